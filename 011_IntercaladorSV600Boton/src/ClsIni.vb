@@ -33,8 +33,8 @@ Public Class ClsIni
     Private Declare Function WritePrivateProfileString Lib "kernel32" _
          Alias "WritePrivateProfileStringA" _
     (ByVal lpApplicationName As String, _
-     ByVal lpKeyName As String, _
-     ByVal lpString As String, _
+     <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpKeyName As String, _
+     <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpString As String, _
      ByVal lpFileName As String) As Int32
 #End Region
 
@@ -264,7 +264,7 @@ Public Class ClsIni
         ' empty array.
         If nLen > 0 Then
             ' Strip off extra Chr(0) at end and Trim the results
-            sBuffer = sBuffer.Substring(0, nLen - 2).TrimEnd()
+            sBuffer = sBuffer.Substring(0, nLen - 1).TrimEnd()
 
             ' Split on vbNullChar (Chr(0)) and "="
             sResult = sBuffer.Split(vbNullChar, "="c)

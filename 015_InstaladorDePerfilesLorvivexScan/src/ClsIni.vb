@@ -11,7 +11,7 @@ Public Class ClsIni
     Private Declare Function GetPrivateProfileSectionNames Lib "kernel32" Alias "GetPrivateProfileSectionNamesA" (ByVal lpszReturnBuffer As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
     Private Declare Function GetPrivateProfileSection Lib "kernel32" Alias "GetPrivateProfileSectionA" (ByVal lpAppName As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
     Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, ByVal lpFileName As String) As Integer
 
 
     '===============================================================================================
@@ -176,7 +176,7 @@ Public Class ClsIni
         sBuffer = New String(Chr(0), 32767)
         Dim dwBufferLength As Integer = GetPrivateProfileSection(sSection, sBuffer, sBuffer.Length, _strIniFile)
         If (dwBufferLength > 0) Then
-            sBuffer = sBuffer.Substring(0, dwBufferLength - 2).TrimEnd()
+            sBuffer = sBuffer.Substring(0, dwBufferLength - 1).TrimEnd()
             sList = sBuffer.Split(ControlChars.NullChar, "="c)
         End If
             Return sList
