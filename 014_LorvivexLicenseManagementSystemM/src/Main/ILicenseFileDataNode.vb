@@ -23,9 +23,9 @@ Namespace Main
     End Interface
 
     ''' <summary>
-    ''' Extra data of a licence entry; the licence file may leave it empty.
+    ''' Extra data of a licence entry as "Key#Value" entries; the licence file may leave it empty.
     ''' </summary>
     Public Class LicenseFileDataNodeAdditionalData
-        Public Property Data As String
+        Public Property Entries As New List(Of String)
     End Class
 End Namespace

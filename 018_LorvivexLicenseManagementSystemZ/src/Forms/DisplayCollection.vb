@@ -157,7 +157,7 @@ Public Class DisplayRequest
 
 #Region " Properties "
 
-    Public Property IdProduct As Integer Implements Interfaces.IDisplayRequest.IdProduct
+    Public Property IdProduct As Integer Implements IDisplayRequest.IdProduct
         Get
             Return _idProduct
         End Get
@@ -166,7 +166,7 @@ Public Class DisplayRequest
             OnPropertyChanged("IdProduct")
         End Set
     End Property
-    Public Property ProductName As String Implements Interfaces.IDisplayRequest.ProductName
+    Public Property ProductName As String Implements IDisplayRequest.ProductName
         Get
             Return _productName
         End Get
@@ -175,7 +175,7 @@ Public Class DisplayRequest
             OnPropertyChanged("ProductName")
         End Set
     End Property
-    Public Property IdVersion As Integer Implements Interfaces.IDisplayRequest.IdVersion
+    Public Property IdVersion As Integer Implements IDisplayRequest.IdVersion
         Get
             Return _idVersion
         End Get
@@ -184,7 +184,7 @@ Public Class DisplayRequest
             OnPropertyChanged("IdVersion")
         End Set
     End Property
-    Public Property VersionName As String Implements Interfaces.IDisplayRequest.VersionName
+    Public Property VersionName As String Implements IDisplayRequest.VersionName
         Get
             Return _versionName
         End Get
@@ -193,7 +193,7 @@ Public Class DisplayRequest
             OnPropertyChanged("VersionName")
         End Set
     End Property
-    Public Property IdInstalledVersion As Integer Implements Interfaces.IDisplayRequest.IdInstalledVersion
+    Public Property IdInstalledVersion As Integer Implements IDisplayRequest.IdInstalledVersion
         Get
             Return _idInstalledVersion
         End Get
@@ -202,7 +202,7 @@ Public Class DisplayRequest
             OnPropertyChanged("IdInstalledVersion")
         End Set
     End Property
-    Public Property InstalledVersionName As String Implements Interfaces.IDisplayRequest.InstalledVersionName
+    Public Property InstalledVersionName As String Implements IDisplayRequest.InstalledVersionName
         Get
             Return _installedVersionName
         End Get
@@ -211,7 +211,7 @@ Public Class DisplayRequest
             OnPropertyChanged("InstalledVersionName")
         End Set
     End Property
-    Public Property IdRequestType As Integer Implements Interfaces.IDisplayRequest.IdRequestType
+    Public Property IdRequestType As Integer Implements IDisplayRequest.IdRequestType
         Get
             Return _idRequestType
         End Get
@@ -220,7 +220,7 @@ Public Class DisplayRequest
             OnPropertyChanged("IdRequestType")
         End Set
     End Property
-    Public Property RequestTypeName As String Implements Interfaces.IDisplayRequest.RequestTypeName
+    Public Property RequestTypeName As String Implements IDisplayRequest.RequestTypeName
         Get
             Return _requestTypeName
         End Get
@@ -229,7 +229,7 @@ Public Class DisplayRequest
             OnPropertyChanged("RequestTypeName")
         End Set
     End Property
-    Public Property IdReason As Integer Implements Interfaces.IDisplayRequest.IdReason
+    Public Property IdReason As Integer Implements IDisplayRequest.IdReason
         Get
             Return _idReason
         End Get
@@ -238,7 +238,7 @@ Public Class DisplayRequest
             OnPropertyChanged("IdReason")
         End Set
     End Property
-    Public Property ReasonName As String Implements Interfaces.IDisplayRequest.ReasonName
+    Public Property ReasonName As String Implements IDisplayRequest.ReasonName
         Get
             Return _reasonName
         End Get
@@ -248,7 +248,7 @@ Public Class DisplayRequest
         End Set
     End Property
 
-    Public Property Key As String Implements Interfaces.IDisplayRequest.Key
+    Public Property Key As String Implements IDisplayRequest.Key
         Get
             Return _key
         End Get
@@ -258,7 +258,7 @@ Public Class DisplayRequest
         End Set
     End Property
 
-    Public Property DistributorCode As String Implements Interfaces.IDisplayRequest.DistributorCode
+    Public Property DistributorCode As String Implements IDisplayRequest.DistributorCode
         Get
             Return _distributorCode
         End Get
@@ -268,17 +268,17 @@ Public Class DisplayRequest
         End Set
     End Property
 
-    Public Property DistributorPass As String Implements Interfaces.IDisplayRequest.DistributorPass
+    Public Property DistributorPass As String Implements IDisplayRequest.DistributorPass
         Get
             Return _DistributorPass
         End Get
         Set(value As String)
             _DistributorPass = value
-            OnPropertyChanged("PreactivationCode")
+            OnPropertyChanged("DistributorPass")
         End Set
     End Property
 
-    Public Property Distributor As Boolean Implements Interfaces.IDisplayRequest.Distributor
+    Public Property Distributor As Boolean Implements IDisplayRequest.Distributor
         Get
             Return _distributor
         End Get
@@ -288,7 +288,7 @@ Public Class DisplayRequest
         End Set
     End Property
 
-    Public Property IdProductMode As Integer Implements Interfaces.IDisplayRequest.IdProductMode
+    Public Property IdProductMode As Integer Implements IDisplayRequest.IdProductMode
         Get
             Return _IdProductMode
         End Get
@@ -298,7 +298,7 @@ Public Class DisplayRequest
         End Set
     End Property
 
-    Public Property ProductModeName As String Implements Interfaces.IDisplayRequest.ProductModeName
+    Public Property ProductModeName As String Implements IDisplayRequest.ProductModeName
         Get
             Return _ProductModeName
         End Get
@@ -308,7 +308,7 @@ Public Class DisplayRequest
         End Set
     End Property
 
-    Public Property IdDistributor As Integer? Implements Interfaces.IDisplayRequest.IdDistributor
+    Public Property IdDistributor As Integer? Implements IDisplayRequest.IdDistributor
         Get
             Return _IdDistributor
         End Get
@@ -351,7 +351,7 @@ Public Class FormManager
     ''' <summary>
     ''' Returns a preconfigured Form to gather more information about the client.
     ''' </summary>
-    Public Function GetUntrustedClientDataForm() As System.Windows.Forms.Form Implements Interfaces.IFormManager.GetUntrustedClientDataForm
+    Public Function GetUntrustedClientDataForm() As System.Windows.Forms.Form Implements IFormManager.GetUntrustedClientDataForm
         ' The form instance comes from the container. If the registered IfrmUntrustedClientData
         ' type does not derive from Form, the cast throws InvalidCastException.
         Dim lform As IfrmUntrustedClientData = AgentIoC.Container.Resolve(Of IfrmUntrustedClientData)()

@@ -22,7 +22,7 @@ Public Class Response
     ''' Not exposed to COM clients.
     ''' </summary>
     <System.Runtime.InteropServices.ComVisible(False)> _
-    Public Sub AddDataValue(ByVal NewKey As String, ByVal NewValue As String)
+    Public Sub AddDataValue(ByVal NewKey As String, ByVal NewValue As String) Implements IResponse.AddDataValue
         Dim PreSize As Integer = 0
         PreSize = Me.DataValuesCount
         ' ReDim sets the upper bound, so bound PreSize gives PreSize + 1 slots. With 2 pairs held,
