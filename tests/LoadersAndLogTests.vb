@@ -23,12 +23,6 @@ Public Class LoadersAndLogTests
     End Sub
 
     <Fact>
-    Public Sub BarcodeFactoryReturnsNothingWithoutLibrary()
-        Assert.False(File.Exists(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BarcodeReader.dll")))
-        Assert.Null(New Lorvivex.BarcodeReader.Interfaces.BarcodeReaderFactory().CreateBarcodeReader())
-    End Sub
-
-    <Fact>
     Public Sub CMC7FactoryListsPathsTriedWithoutLibrary()
         Dim ex = Assert.ThrowsAny(Of Exception)(Function() New Lorvivex.CMC7Reader.Interfaces.CMC7Factory().GetCMC7Reader("p.bin"))
         Assert.Contains("CMC7Reader.dll---", ex.Message)

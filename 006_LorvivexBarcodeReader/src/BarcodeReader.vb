@@ -14,7 +14,7 @@ Partial Public Class BarcodeReader
     Public Property Top As Integer = 0 Implements IBarCodeReader.Top
     Public Property Width As Integer = 0 Implements IBarCodeReader.Width
     Public Property ExpectedNumber As Integer = Integer.MinValue Implements IBarCodeReader.ExpectedNumber
-    Public Property ScanMode As EnumScanMode = EnumScanMode.Default Implements IBarCodeReader.ScanMode
+    Public Property ScanMode As EnumScanMode = EnumScanMode.Speed Implements IBarCodeReader.ScanMode
     Private Property Disabled1DBarcodeSubtype As New List(Of EnumBarcode1DFormat)
     <System.Runtime.InteropServices.ComVisible(False)>
     Public Function scan(ByVal bmp As Bitmap, ByVal type As EnumBarcodeType) As List(Of IBarcodeResponse) Implements IBarCodeReader.scan
