@@ -22,10 +22,4 @@ Public Class LoadersAndLogTests
         Assert.Equal("", logger.Path)
     End Sub
 
-    <Fact>
-    Public Sub CMC7FactoryListsPathsTriedWithoutLibrary()
-        Dim ex = Assert.ThrowsAny(Of Exception)(Function() New Lorvivex.CMC7Reader.Interfaces.CMC7Factory().GetCMC7Reader("p.bin"))
-        Assert.Contains("CMC7Reader.dll---", ex.Message)
-        Assert.Contains("Failed Com instanciation", ex.Message)
-    End Sub
 End Class

@@ -12,7 +12,7 @@ Public Class LectorCMC7
     ''' <summary>
     ''' Path to the file containing the patterns for Neuronal Recognition
     ''' </summary>
-    Public Property PatternFilePath As String
+    Public Property PatternFilePath As String Implements ICMC7Reader.PatternFilePath
         Set(value As String)
             _PathDePatrones = value
         End Set
@@ -70,7 +70,7 @@ Public Class LectorCMC7
     ''' <param name="CadenaAMostrar">String to set</param>
     ''' <exception cref="System.Exception">Throws any exception if CaracterCMC7 do not represents
     ''' a valid CMC7 special character</exception>
-    Public Sub ConfigureSpecialCharacter(ByVal CaracterCMC7 As Interfaces.EnumCMC7, ByVal CadenaAMostrar As String)
+    Public Sub ConfigureSpecialCharacter(ByVal CaracterCMC7 As Interfaces.EnumCMC7, ByVal CadenaAMostrar As String) Implements ICMC7Reader.ConfigureSpecialCharacter
         If CaracterCMC7 < 10 Then Throw New System.Exception("Solo se pueden establecer cadenas personalizadas para los caracteres especiales.")
 
         If Not ConfigMostrarCaracteres.ConfiguracionMostrarCaracteres.ContainsKey(CaracterCMC7) Then
@@ -264,13 +264,13 @@ Public Class LectorCMC7
         Return ObtenerCMC7DeImagenParcial(bmp)
     End Function
 
-    Public Function CheckLicense() As Boolean
+    Public Function CheckLicense() As Boolean Implements ICMC7Reader.CheckLicense
         Dim Gestor As New LicenseManager
 
         Return Gestor.CheckLicencia(False)
     End Function
 
-    Public Function AskLicense() As Boolean
+    Public Function AskLicense() As Boolean Implements ICMC7Reader.AskLicense
         Dim Gestor As New LicenseManager
 
         Return Gestor.CheckLicencia(True)
