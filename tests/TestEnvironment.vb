@@ -24,6 +24,16 @@ Public Module TestEnvironment
         Return Path.Combine({dir.FullName}.Concat(parts).ToArray())
     End Function
 
+    ''' <summary>Writes a settings file of the stand-ins: one element per setting under the root.</summary>
+    Public Sub WriteSettings(path As String, root As String, ParamArray settings As String())
+        Directory.CreateDirectory(IO.Path.GetDirectoryName(path))
+        Dim document As New XElement(root)
+        For i = 0 To settings.Length - 1 Step 2
+            document.Add(New XElement(settings(i), settings(i + 1)))
+        Next
+        document.Save(path)
+    End Sub
+
     Public Function NewTempFolder() As String
         Dim dir = Path.Combine(Path.GetTempPath(), "sec-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)

@@ -537,7 +537,7 @@ Public Class DbServices
         localidad.CodigoLocalidad = reader.GetString(reader.GetOrdinal("CodigoBarrio"))
         localidad.CodigoMunicipio = reader.GetString(reader.GetOrdinal("CodigoCiudad"))
         localidad.CodigoProvincia = reader.GetString(reader.GetOrdinal("CodigoProvincia"))
-        localidad.Barrio = reader.GetString(reader.GetOrdinal("Barrio"))
+        localidad.NombreLocalidad = reader.GetString(reader.GetOrdinal("Barrio"))
         Return localidad
     End Function
 

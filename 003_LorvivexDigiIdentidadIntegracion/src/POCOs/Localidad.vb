@@ -6,6 +6,6 @@ Namespace POCOs
         Public Property CodigoProvincia As String
         Public Property CodigoMunicipio As String
         Public Property CodigoLocalidad As String
-        Public Property az As String
+        Public Property NombreLocalidad As String
     End Class
 End Namespace
