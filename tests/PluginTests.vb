@@ -16,10 +16,12 @@ Public Class PluginTests
     Public Sub Dispose() Implements IDisposable.Dispose
         File.Delete(Ajustes.SettingsPath)
         File.Delete(ILorvivexConfig_3_0_1.Ajustes.SettingsPath)
+        File.Delete(Lorvivex.DigiIdentidad.Integracion.Scriba.Configuracion.DefaultPath)
     End Sub
 
     Private Sub DigiIdentidadSettings(debug As Boolean)
-        WriteSettings(Ajustes.SettingsPath, "DigiIdentidad", "RaizIdentidad", _root, "RutaCarpetasImagenesSinProcesar", _raw, "GuardarParaDebug", debug.ToString())
+        WriteSettings(Ajustes.SettingsPath, "DigiIdentidad", "RaizIdentidad", _root, "RutaCarpetasImagenesSinProcesar", _raw, "GuardarParaDebug", debug.ToString(),
+                      "RutaCarpetasExportadosCSV", _root)
     End Sub
 
     ''' <summary>A scanned document whose front and back images exist.</summary>
@@ -118,5 +120,53 @@ Public Class PluginTests
         ' Mono has no OleDb: the database step fails and the document is not stored.
         Assert.False(CreatePlugin(plugin).GuardarDocumento(Documento(), msg))
         Assert.Equal("OleDb is not implemented.", msg)
+    End Sub
+
+    <Fact>
+    Public Sub EmpeniosFindsItsDatabaseAndCopiesForDebug()
+        Const plugin = "Lorvivex.DigiIdentidad.Integracion.Empenios"
+        Dim ex = Assert.Throws(Of System.Configuration.ConfigurationErrorsException)(Function() CreatePlugin(plugin))
+        Assert.EndsWith(Path.Combine(_root, "Empenos2016_Datos.accdb"), ex.Message)
+        File.WriteAllText(Path.Combine(_root, "Empenos2016_Datos.accdb"), "")
+        Assert.NotNull(CreatePlugin(plugin))
+        Dim settings = Lorvivex.DigiIdentidad.Integracion.Empenios.My.MySettings.Default
+        settings.NombreMDB = "otra.accdb"
+        Try
+            Assert.EndsWith("otra.accdb", Assert.Throws(Of System.Configuration.ConfigurationErrorsException)(Function() CreatePlugin(plugin)).Message)
+            ' The debug copy, the step before the database, follows its own setting.
+            Dim debug As New Lorvivex.DigiIdentidad.Integracion.Empenios.GuardarParaDebug()
+            debug.SavePOCO(Documento())
+            Assert.False(Directory.Exists(Path.Combine(_raw, "Debug")))
+            settings.GuardarParaDebug = True
+            debug.SavePOCO(Documento())
+            Assert.Equal(3, Directory.GetFiles(Path.Combine(_raw, "Debug")).Length)
+        Finally
+            settings.NombreMDB = ""
+            settings.GuardarParaDebug = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ScribaWritesItsTemplateAndChecksItsConfiguration()
+        Const plugin = "Lorvivex.DigiIdentidad.Integracion.Scriba"
+        Dim conf = Lorvivex.DigiIdentidad.Integracion.Scriba.Configuracion.DefaultPath
+        File.Delete(conf)
+        Assert.Contains("plantilla", Assert.Throws(Of System.Configuration.ConfigurationErrorsException)(Function() CreatePlugin(plugin)).Message)
+        Assert.True(File.Exists(conf))
+        Assert.Contains("no está configurado", Assert.Throws(Of System.Configuration.ConfigurationErrorsException)(Function() CreatePlugin(plugin)).Message)
+
+        Dim settings As New Lorvivex.DigiIdentidad.Integracion.Scriba.Configuracion With {
+            .GuardarParaDebug = True, .ImagesPath = Path.Combine(_root, "no"), .MdbPath = Path.Combine(_root, "imagenes.mdb")}
+        Lorvivex.DigiIdentidad.Integracion.Scriba.Configuracion.Guardar(settings)
+        Assert.Contains("imágenes no es correcto", Assert.Throws(Of System.Configuration.ConfigurationErrorsException)(Function() CreatePlugin(plugin)).Message)
+        settings.ImagesPath = _root
+        Lorvivex.DigiIdentidad.Integracion.Scriba.Configuracion.Guardar(settings)
+        Assert.Contains("base de datos de imágenes no es correcta", Assert.Throws(Of System.Configuration.ConfigurationErrorsException)(Function() CreatePlugin(plugin)).Message)
+        File.WriteAllText(settings.MdbPath, "")
+        Assert.NotNull(CreatePlugin(plugin))
+
+        ' The debug copy, the step before the database.
+        Call New Lorvivex.DigiIdentidad.Integracion.Scriba.GuardarParaDebug().Guardar(Documento(), Lorvivex.DigiIdentidad.Integracion.Scriba.Configuracion.Cargar())
+        Assert.Equal(3, Directory.GetFiles(Path.Combine(_root, "Debug")).Length)
     End Sub
 End Class

@@ -8,7 +8,7 @@ Public Class GuardarParaDebug
     ''' <summary>
     ''' Does nothing unless the GuardarParaDebug setting is on.
     ''' </summary>
-    Public Sub g(currentDoc As obmezaDocumentoIdentidad)
+    Public Sub SavePOCO(currentDoc As obmezaDocumentoIdentidad)
         My.Application.Log.WriteEntry("Iniciando 'GuardarParaDebug' ...")
 
         If Not My.Settings.GuardarParaDebug Then

@@ -50,7 +50,7 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
 
     End Sub
 
-    Public Sub Limpiar()
+    Public Sub Limpiar() Implements IObmezaDocumentoIdentidadExternalProcessing.Limpiar
         SimpleLog.Log("Iniciando 'Limpiar' ...")
         ' Nothing to delete before the first GuardarDocumento call.
         If _listaArchivos2Borrar Is Nothing OrElse _listaArchivos2Borrar.Count = 0 Then

@@ -62,24 +62,15 @@ Namespace Lorvivex.DigiIdentidad.Core
     End Enum
 
     ''' <summary>
-    ''' The scanned document as the plug-ins and SVED read it.
+    ''' The scanned document's data, as the plug-ins and SVED read it.
     ''' </summary>
-    Public Interface IntnDocumentoIdentidad
-        Property NumeroDocumento As String
-        Property TipoDeDocumento As obmezaTipoDocumento
-        Property RutaImagenAnverso As String
-        Property RutaImagenReverso As String
-    End Interface
-
     <Serializable>
-    Public Class obmezaDocumentoIdentidad
-        Implements IntnDocumentoIdentidad
-
-        Public Property NumeroDocumento As String Implements IntnDocumentoIdentidad.NumeroDocumento
-        Public Property TipoDeDocumento As obmezaTipoDocumento Implements IntnDocumentoIdentidad.TipoDeDocumento
+    Public Class IntnDocumentoIdentidad
+        Public Property NumeroDocumento As String
+        Public Property TipoDeDocumento As obmezaTipoDocumento
         Public Property TipoDeDocumentoAnverso As obmezaTipoDocumento
-        Public Property RutaImagenAnverso As String Implements IntnDocumentoIdentidad.RutaImagenAnverso
-        Public Property RutaImagenReverso As String Implements IntnDocumentoIdentidad.RutaImagenReverso
+        Public Property RutaImagenAnverso As String
+        Public Property RutaImagenReverso As String
         Public Property RutaImagenFoto As String
         Public Property RutaImagenFirma As String
         Public Property MRZ As String
@@ -102,6 +93,11 @@ Namespace Lorvivex.DigiIdentidad.Core
         Public Property Domicilio As String
         Public Property Localidad As String
         Public Property Provincia As String
+    End Class
+
+    <Serializable>
+    Public Class obmezaDocumentoIdentidad
+        Inherits IntnDocumentoIdentidad
 
         Public Function Clone() As obmezaDocumentoIdentidad
             Return DirectCast(MemberwiseClone(), obmezaDocumentoIdentidad)
