@@ -1,0 +1,113 @@
+Imports System.Windows.Forms
+Imports Microsoft.Win32
+Imports InstaladorDePerfilesLorvivexScanSnap
+Imports Lorvivex.DigiIdentidad.Core
+
+Public Class InstallerTests
+    Implements IDisposable
+
+    Private ReadOnly _profiles As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "LorvivexPerfilesScanSnap")
+    Private _scanSnap As Process
+
+    Public Sub New()
+        UseTestRegistry()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _scanSnap IsNot Nothing Then _scanSnap.Kill()
+        File.Delete(Ajustes.SettingsPath)
+        Registry.LocalMachine.DeleteSubKeyTree("Software\Lorvivex\DigiIdentidad", False)
+    End Sub
+
+    Private Sub StartScanSnapManager()
+        _scanSnap = Process.Start(RepoPath("stubs", "Programs", "PfuSsMon"))
+        Dim deadline = Date.Now.AddSeconds(10)
+        While Process.GetProcessesByName("PfuSsMon").Length = 0 AndAlso Date.Now < deadline
+            Threading.Thread.Sleep(50)
+        End While
+    End Sub
+
+    Private Shared Sub DigiIdentidad(scanner As String, sinProcesar As String)
+        Dim settings As New XElement("DigiIdentidad", New XElement("EscanerNombre", scanner),
+            New XElement("Clave", New XAttribute("Seccion", "Integracion_DigiIdentidad"),
+                         New XAttribute("Nombre", "RutaCarpetaSinProcesarIntegracionDigiIdentidad"), sinProcesar))
+        Directory.CreateDirectory(Path.GetDirectoryName(Ajustes.SettingsPath))
+        settings.Save(Ajustes.SettingsPath)
+    End Sub
+
+    <Fact>
+    Public Sub StopsWhenScanSnapManagerIsNotRunning()
+        Assert.Empty(Process.GetProcessesByName("PfuSsMon"))
+        Dim message As String = Nothing
+        Dim closer = WhenShown(Of Form)(Sub(f)
+                                            message = f.GetType().Name
+                                            f.Close()
+                                        End Sub, Function(f) Not TypeOf f Is fMain)
+        Dim form As New fMain()
+        form.Show()
+        Application.DoEvents()
+        Assert.True(closer.Wait(10000))
+        Assert.Contains("MessageBox", message)
+        Assert.True(form.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub InstallsTheProfileOfDigiIdentidadsScanner()
+        StartScanSnapManager()
+        Dim digi = NewTempFolder(), sinProcesar = NewTempFolder()
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Lorvivex\DigiIdentidad", "PATH", digi)
+        DigiIdentidad("ScanSnap_SV600", sinProcesar)
+        Using form As New fMain()
+            form.Show()
+            Dim ini = Path.Combine(_profiles, "SV600.ini")
+            Assert.Equal({"SV600", "Instalado", "SV600", sinProcesar, Path.Combine(digi, "IntercaladorSV600Boton.exe"), ini},
+                         {form.TextBoxNombrePerfil.Text, form.TextBoxDigiIdentidadInstalado.Text, form.TextBoxEscanerSeleccionado.Text,
+                          form.TextBoxRutaCarpetaSinProcesar.Text, form.TextBoxRutaEjecutable.Text, form.TextBoxRutaArchivoConfiguracion.Text})
+            Dim profile As New IntercaladorSV600Boton.ClsIni(ini)
+            Assert.Equal(sinProcesar, profile.ReadEntry_Base("Scanning", "SaveFolder"))
+            Assert.Equal({"0", "0"}, {profile.ReadEntry_Base("Launch", "WithoutLaunch"), profile.ReadEntry_Base("Application", "AppSetting")})
+            Dim key = If(Environment.Is64BitOperatingSystem, "HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\PFU\ScanSnap Extension\LorvivexInstaladorDePerfiles",
+                         "HKEY_LOCAL_MACHINE\SOFTWARE\PFU\ScanSnap Extension\LorvivexInstaladorDePerfiles")
+            Assert.Equal(ini, Registry.GetValue(key, "Config", Nothing))
+            Assert.Equal(digi, Registry.GetValue(key, "Path", Nothing))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MissingValuesGetThePicturesFolderAndAFakeExecutable()
+        DigiIdentidad("ScanSnap_IX500", "")
+        Dim perfil As New NuevoPerfil With {.PathDeInstalacion = NewTempFolder()}
+        Dim recolector As New ManejadorEstadoDigiIdentidad()
+        Assert.True(recolector.ObtenerDigiIdentidad())
+        perfil.EstadoDigiIdentidad.EscanerSelecionado = recolector.ObtenerEscanerDigiIdentidad()
+        perfil.EstadoDigiIdentidad.CarpetaSinProcesar = recolector.ObtenerCarpetaSinProcesar()
+        perfil.EstadoDigiIdentidad.RutaEjecutableDigiIdentidad = recolector.ObtenerEjecutableDigiIdentidad()
+        Assert.Equal("IX500", perfil.EstadoDigiIdentidad.EscanerSelecionado)
+        Assert.Null(perfil.EstadoDigiIdentidad.RutaEjecutableDigiIdentidad)
+
+        Dim rellena As New EstablecerValoresNoObtenidos(perfil)
+        Assert.False(rellena.exitProgram)
+        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.MyPictures), perfil.EstadoDigiIdentidad.CarpetaSinProcesar)
+        Assert.Equal(Path.Combine(perfil.PathDeInstalacion, "fakeExe", "fExe.exe"), perfil.EstadoDigiIdentidad.RutaEjecutableDigiIdentidad)
+        Assert.True(File.Exists(perfil.EstadoDigiIdentidad.RutaEjecutableDigiIdentidad))
+
+        DigiIdentidad("ScanSnap_Nuevo", "")
+        Assert.Null(recolector.ObtenerEscanerDigiIdentidad())
+    End Sub
+
+    <Fact>
+    Public Sub ScannerChooserReturnsTheChoiceOrCancel()
+        WhenShown(Of VentanaSeleccionEscaner)(Sub(f)
+                                                  f.ComboBox1.SelectedIndex = 1
+                                                  f.ButtonOK.PerformClick()
+                                              End Sub)
+        Using chooser As New VentanaSeleccionEscaner([Enum].GetNames(GetType(EnumeradoDeEscaneres)))
+            Assert.Equal(DialogResult.OK, chooser.ShowDialog())
+            Assert.Equal("IX500", chooser.EscanerSeleccionado)
+        End Using
+        WhenShown(Of VentanaSeleccionEscaner)(Sub(f) f.ButtonCancelar.PerformClick())
+        Using chooser As New VentanaSeleccionEscaner({"S300"})
+            Assert.Equal(DialogResult.Cancel, chooser.ShowDialog())
+        End Using
+    End Sub
+End Class
