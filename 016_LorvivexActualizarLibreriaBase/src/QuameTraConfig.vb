@@ -31,11 +31,17 @@ Public Class QuameTraConfig
         End Using
     End Function
 
+    ''' <summary>
+    ''' Written to a temporary file that then replaces the configuration, so that the updater and
+    ''' the scheduler never read a half-written file.
+    ''' </summary>
     Public Sub Save()
         Directory.CreateDirectory(Folder)
-        Using stream As New FileStream(DefaultPath, FileMode.Create)
+        Dim temporal = DefaultPath & "." & Guid.NewGuid().ToString("N")
+        Using stream As New FileStream(temporal, FileMode.Create)
             Call New XmlSerializer(GetType(QuameTraConfig)).Serialize(stream, Me)
         End Using
+        If File.Exists(DefaultPath) Then File.Replace(temporal, DefaultPath, Nothing) Else File.Move(temporal, DefaultPath)
     End Sub
 End Class
 
