@@ -39,10 +39,11 @@ Public Class AgentTests
 
     <Fact>
     Public Sub HaveIRightWithoutLicenseFileIsRefusedWithoutWindow()
+        Dim forms = Application.OpenForms.Count
         Dim r = Invoke("HaveIRight", "BarcodeReader", "1")
         Assert.False(r.Response)
         Assert.Equal(EnumResponseCode.LicenseFileNotFound, r.Code)
-        Assert.Empty(Application.OpenForms.OfType(Of Form)())
+        Assert.Equal(forms, Application.OpenForms.Count)
     End Sub
 
     <Fact>
