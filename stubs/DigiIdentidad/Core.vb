@@ -251,3 +251,43 @@ Namespace Lorvivex.DigiIdentidad.DigiIdentidad
         End Function
     End Module
 End Namespace
+
+Namespace Lorvivex.DigiIdentidad.Repositorio
+    ''' <summary>
+    ''' DigiIdentidad's image repository: each document in root\last two\first\number\ with
+    ''' number1.jpg (front), number2.jpg (back) and number.xml, as EscanIdentidad stores it.
+    ''' </summary>
+    Public Class Repositorio
+        Private ReadOnly _raiz As String
+
+        Public Sub New(raiz As String, soloLectura As Boolean)
+            _raiz = raiz
+        End Sub
+
+        Public ReadOnly Property ExtensionArchivo As String = ".jpg"
+        Public Property NumeroDocumento As String
+        Public Property RutaCarpetaDocumento As String
+        Public Property RutaImagenAnverso As String
+        Public Property RutaImagenoReverso As String
+
+        Public Function ExisteObtenDI(numero As String) As Boolean
+            If String.IsNullOrEmpty(numero) Then Return False
+            Dim carpeta = Path.Combine(_raiz, Right(numero, 2), Left(numero, 1), numero)
+            Dim anverso = Path.Combine(carpeta, numero & "1" & ExtensionArchivo)
+            If Not File.Exists(anverso) Then Return False
+            NumeroDocumento = numero
+            RutaCarpetaDocumento = carpeta
+            RutaImagenAnverso = anverso
+            RutaImagenoReverso = Path.Combine(carpeta, numero & "2" & ExtensionArchivo)
+            Return True
+        End Function
+
+        Public Function ObtenerObjetoDocumentoIdentiad(numero As String) As Core.obmezaDocumentoIdentidad
+            Dim xml = Path.Combine(RutaCarpetaDocumento, numero & ".xml")
+            If Not File.Exists(xml) Then Return New Core.obmezaDocumentoIdentidad With {.NumeroDocumento = numero, .RutaImagenAnverso = RutaImagenAnverso, .RutaImagenReverso = RutaImagenoReverso}
+            Using stream As New FileStream(xml, FileMode.Open, FileAccess.Read)
+                Return DirectCast(New XmlSerializer(GetType(Core.obmezaDocumentoIdentidad)).Deserialize(stream), Core.obmezaDocumentoIdentidad)
+            End Using
+        End Function
+    End Class
+End Namespace

@@ -15,6 +15,13 @@ Namespace ILorvivexConfig_3_0_1
             Dim elemento = XDocument.Load(SettingsPath).Root.Element(nombre)
             Return If(elemento Is Nothing, String.Empty, elemento.Value)
         End Function
+
+        Public Shared Sub Escribir(nombre As String, valor As String)
+            Dim documento = If(File.Exists(SettingsPath), XDocument.Load(SettingsPath), New XDocument(New XElement("EnlaceLorvivex")))
+            documento.Root.SetElementValue(nombre, valor)
+            Directory.CreateDirectory(Path.GetDirectoryName(SettingsPath))
+            documento.Save(SettingsPath)
+        End Sub
     End Class
 
     Public Class ClsFactory
@@ -85,6 +92,31 @@ Namespace ILorvivexConfig_3_0_1
             Get
                 Return Ajustes.Leer("Mdw")
             End Get
+        End Property
+    End Class
+End Namespace
+
+Namespace LorvivexConfig_3_0_3
+    ''' <summary>
+    ''' The identity-document folders of the notary software, from the same settings file; the
+    ''' folder can be changed and is written back.
+    ''' </summary>
+    Public Class Identidad
+        Public ReadOnly Property Carpetas As New CarpetasIdentidad
+    End Class
+
+    Public Class CarpetasIdentidad
+        Public ReadOnly Property DocUni As New DocUniIdentidad
+    End Class
+
+    Public Class DocUniIdentidad
+        Public Property Identidad As String
+            Get
+                Return ILorvivexConfig_3_0_1.Ajustes.Leer("Identidad")
+            End Get
+            Set(value As String)
+                ILorvivexConfig_3_0_1.Ajustes.Escribir("Identidad", value)
+            End Set
         End Property
     End Class
 End Namespace
