@@ -66,7 +66,9 @@ Public MustInherit Class LibreriaBaseMain
     Public Property ActualizaComponente As Boolean
 
     Public Overridable Function EstaInstalado() As Boolean Implements IActualizarLibLorvivex.EstaInstalado
-        Return UninstallEntry() IsNot Nothing
+        Using key = UninstallEntry()
+            Return key IsNot Nothing
+        End Using
     End Function
 
     ''' <summary>

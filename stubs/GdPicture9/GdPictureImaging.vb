@@ -16,15 +16,10 @@ Namespace GdPicture9
     End Enum
 
     ''' <summary>
-    ''' Keys are accepted and kept; the stand-in needs none to work.
+    ''' Keys are accepted; the stand-in needs none to work.
     ''' </summary>
     Public Class LicenseManager
-        Private Shared ReadOnly _keys As New List(Of String)
-
         Public Function RegisterKEY(key As String) As Boolean
-            SyncLock _keys
-                _keys.Add(key)
-            End SyncLock
             Return True
         End Function
     End Class
