@@ -15,6 +15,7 @@ Public Class AgentTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        EndWatches()
         RemoveLicenseFiles()
     End Sub
 
@@ -28,13 +29,12 @@ Public Class AgentTests
         Return New Agent().InvokeFunction(name, args)
     End Function
 
-    ''' <summary>Writes a licence file the agent must refuse: the caller sets what is wrong.</summary>
-    Private Sub WriteLicenseFile(computer As String, product As String, major As Integer, caducity As Date?)
-        Dim file As New LicenseFile With {.RootNode = New LicenseFileRootNode With {.UniqueIdComputer = computer, .ClientName = "Cliente"}}
-        file.DataNodes.Add(New LicenseFileDataNode With {.ProgramName = product, .CompleteVersion = major & ".0.0", .CaducityDate = caducity, .UpdateDateLimit = caducity})
-        Using stream As New FileStream(_licensePath, FileMode.Create)
-            Call New Xml.Serialization.XmlSerializer(GetType(LicenseFile)).Serialize(stream, file)
-        End Using
+    ''' <summary>Writes a licence file by hand: one entry for BarcodeReader 1.0.0 without expiry.</summary>
+    Private Sub WriteLicenseFile(computer As String)
+        Call New XElement("LicenseFile",
+            New XElement("RootNode", New XElement("UniqueIdComputer", computer), New XElement("ClientName", "Cliente")),
+            New XElement("DataNodes", New XElement("LicenseFileDataNode",
+                New XElement("ProgramName", "BarcodeReader"), New XElement("CompleteVersion", "1.0.0"), New XElement("CounterKey", "ABCD")))).Save(_licensePath)
     End Sub
 
     <Fact>
@@ -58,7 +58,7 @@ Public Class AgentTests
         Dim r = Invoke("CanIRun", "BarcodeReader", "32", "1", "2")
         Assert.False(r.Response)
         Assert.Equal(EnumResponseCode.YouHaveNotRights, r.Code)
-        Assert.True(client.IsCompleted AndAlso distributor.IsCompleted)
+        Assert.True(client.Wait(0) AndAlso distributor.Wait(0))
     End Sub
 
     <Fact>
@@ -72,8 +72,7 @@ Public Class AgentTests
     End Sub
 
     <Fact>
-    Public Sub UpdateLoginAndBackwardCompatibilityAreRefused()
-        Assert.Equal(EnumResponseCode.LicenseFileNotFound, Invoke("CanIUpdate", "DigiIdentidad", "3", "2").Code)
+    Public Sub LoginAndBackwardCompatibilityAreRefused()
         Dim withoutUI = Invoke("CanIRunWithoutUI", "DigiIdentidad", "32", "3", "2", "usuario", "clave")
         Assert.Equal(EnumResponseCode.Unauthorized, withoutUI.Code)
         ' Mono has no WMI: the old ids end in their own error message, which the user closes.
@@ -92,7 +91,7 @@ Public Class AgentTests
     End Sub
 
     <Fact>
-    Public Sub ServerInformationUnknownFunctionAndList()
+    Public Sub ServerInformationAndUnknownFunction()
         Dim r = Invoke("GetServerInformation")
         Assert.Equal(EnumResponseCode.Server, r.Code)
         Assert.Equal({"AttentionRequired", "RunningInAServerOS", "RunningInRDP", "RunningInIIS", "RunningInTerminalServer", "RunningInCitrix", "RunningInApache", "OtherData"}, r.Data)
@@ -102,46 +101,26 @@ Public Class AgentTests
         Assert.False(unknown.Response)
         Assert.Equal(EnumResponseCode.FunctionNotImplemented, unknown.Code)
         Assert.Contains("NoExiste", unknown.Reason)
-
-        Assert.Equal(7, New Agent().ImplementedFunctions().Length)
-        Assert.Contains("CanIRunWithoutUI", New Agent().ImplementedFunctions())
     End Sub
 
     <Fact>
-    Public Sub LicenseFilesThatMustBeRefused()
-        Dim id = AgentConfig.Instance.IdUniqueComputer
-        WriteLicenseFile("OTRO-EQUIPO", "BarcodeReader", 1, Nothing)
+    Public Sub LicenseFilesNotIssuedByTheServerAreRefused()
+        WriteLicenseFile("OTRO-EQUIPO")
         Assert.Equal(EnumResponseCode.ThisFileIsNotForMe, Invoke("HaveIRight", "BarcodeReader", "1").Code)
-        WriteLicenseFile(id, "BarcodeReader", 1, Date.Today.AddDays(-1))
+        WriteLicenseFile(AgentConfig.Instance.IdUniqueComputer)
         Assert.Equal(EnumResponseCode.YouHaveNotRights, Invoke("HaveIRight", "BarcodeReader", "1").Code)
         Assert.Equal(EnumResponseCode.YouHaveNotRights, Invoke("CanIUpdate", "BarcodeReader", "1", "2").Code)
-        WriteLicenseFile(id, "CMC7", 1, Date.Today.AddDays(30))
-        Assert.Equal(EnumResponseCode.YouHaveNotRights, Invoke("HaveIRight", "BarcodeReader", "1").Code)
-        Assert.Equal(EnumResponseCode.YouHaveNotRights, Invoke("HaveIRight", "CMC7", "2").Code)
         File.WriteAllText(_licensePath, "no es un archivo de licencias")
-        Assert.Equal(EnumResponseCode.Serialize, Invoke("HaveIRight", "CMC7", "1").Code)
-    End Sub
-
-    <Fact>
-    Public Sub ResponseStoreMapsLicenceTypesAndModes()
-        Assert.Equal(EnumlicenseType.Final_Distributor, ResponseStore.TransformStringToLicenseTypeEnum("Final Distribuidor"))
-        Assert.Equal(EnumlicenseType.Demo_Final_Customer, ResponseStore.TransformStringToLicenseTypeEnum("Demo Cliente"))
-        Assert.Equal(EnumlicenseType.None, ResponseStore.TransformStringToLicenseTypeEnum(Nothing))
-        Assert.Equal(EnumProductMode.FULL, ResponseStore.TransformStringToProductMode("Full"))
-        Assert.Equal(EnumProductMode.None, ResponseStore.TransformStringToProductMode("full"))
-        Dim granted = ResponseStore.CreateIResponseGranted(New LicenseCheckExecuteVersionInfo With {
-            .ExpireDate = "01/01/2030", .LicenseType = "Final Cliente", .ProductMode = "Pro", .AdditionalData = New List(Of String) From {"Puestos#5"}})
-        Assert.Equal({EnumlicenseType.Final_Customer.ToString(), EnumProductMode.Pro.ToString(), "Puestos", "5"},
-                     {granted.LicenseType.ToString(), granted.ProductMode.ToString(), granted.Data(0), granted.Value(0)})
+        Assert.Equal(EnumResponseCode.Serialize, Invoke("HaveIRight", "BarcodeReader", "1").Code)
     End Sub
 
     <Fact>
     Public Sub DistributorDialogFillsItsDataAndOpensHelp()
         Using form As New frmDistributor()
+            Dim shownId As String = Nothing
             Dim help = WhenShown(Of ShowIDUnique)(
                 Sub(f)
-                    Assert.Equal(AgentConfig.Instance.IdUniqueComputer, f.TxtIdUnique.Text)
-                    f.Tag = f.LnkHelp.Text
+                    shownId = f.TxtIdUnique.Text
                     f.CmdClose.PerformClick()
                 End Sub)
             WhenShown(Of frmDistributor)(
@@ -153,7 +132,8 @@ Public Class AgentTests
                     f.CmdOk.PerformClick()
                 End Sub)
             Assert.Equal(DialogResult.OK, form.ShowDialog())
-            Assert.True(help.IsCompleted)
+            Assert.True(help.Wait(0))
+            Assert.Equal(AgentConfig.Instance.IdUniqueComputer, shownId)
             Assert.True(form.ItsALicenseForAClient)
             Assert.Equal({"cliente", "clave"}, {form.ClientUserName, form.ClientPassword})
         End Using

@@ -9,6 +9,7 @@ Public Class BarcodeTests
     Implements IDisposable
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        EndWatches()
         EstadoLicencia.PermisoEjecutar = False
     End Sub
 

@@ -10,6 +10,7 @@ Public Class Cmc7Tests
     Private Shared ReadOnly _patterns As New Lazy(Of String)(AddressOf PatternFile)
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        EndWatches()
         EstadoLicencia.PermisoEjecutar = False
     End Sub
 

@@ -9,12 +9,12 @@ Public Class InstallerTests
     Private ReadOnly _profiles As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "LorvivexPerfilesScanSnap")
     Private _scanSnap As Process
 
-    Public Sub New()
-        UseTestRegistry()
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _scanSnap IsNot Nothing Then _scanSnap.Kill()
+        EndWatches()
+        If _scanSnap IsNot Nothing Then
+            _scanSnap.Kill()
+            _scanSnap.WaitForExit()
+        End If
         File.Delete(Ajustes.SettingsPath)
         Registry.LocalMachine.DeleteSubKeyTree("Software\Lorvivex\DigiIdentidad", False)
     End Sub
@@ -22,7 +22,7 @@ Public Class InstallerTests
     Private Sub StartScanSnapManager()
         _scanSnap = Process.Start(RepoPath("stubs", "Programs", "PfuSsMon"))
         Dim deadline = Date.Now.AddSeconds(10)
-        While Process.GetProcessesByName("PfuSsMon").Length = 0 AndAlso Date.Now < deadline
+        While Process.GetProcessById(_scanSnap.Id).ProcessName <> "PfuSsMon" AndAlso Date.Now < deadline
             Threading.Thread.Sleep(50)
         End While
     End Sub

@@ -4,7 +4,6 @@ Public Class IntercaladorTests
 
     <Fact>
     Public Sub HandsTheIniFilesToDigiIdentidad()
-        UseTestRegistry()
         Dim digi = NewTempFolder()
         File.Copy(RepoPath("stubs", "Programs", "DigiIdentidad_ScanSnapSV600.exe"), Path.Combine(digi, "DigiIdentidad_ScanSnapSV600.exe"))
         Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Lorvivex\DigiIdentidad", "PATH", digi)

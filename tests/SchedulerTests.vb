@@ -7,14 +7,10 @@ Public Class SchedulerTests
     Implements IDisposable
 
     Public Sub New()
-        UseTestRegistry()
         schedulerMain.QuameTraPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "QuameTra.exe")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each p In Process.GetProcessesByName("TeamViewer")
-            p.Kill()
-        Next
         File.Delete(QuameTraConfig.DefaultPath)
         File.Delete(UpdatesInfo.DefaultPath)
     End Sub
@@ -141,17 +137,30 @@ Public Class SchedulerTests
     Public Sub StartsTeamViewerOnce()
         Dim folder = NewTempFolder()
         Call New QuameTraConfig With {.CarpetaArchivosAdicionales = folder}.Save()
+        Dim others = Process.GetProcessesByName("TeamViewer").Select(Function(p) p.Id).ToList()
+        Dim started As Process() = {}
         Using form As New Planificador()
+            ' Stopped, as its Parar does, so that no task ticks while this test pumps messages.
+            form.PararToolStripMenuItem.PerformClick()
             form.IniciarTeamViewerToolStripMenuItem.PerformClick()
             Assert.Contains("Cliente TeamViewer no encontrado", Messages(form))
             File.Copy(RepoPath("stubs", "Programs", "TeamViewerQS_es-idcCUSTOMID.exe"), Path.Combine(folder, "TeamViewerQS_es-idcCUSTOMID.exe"))
             Process.Start("chmod", "+x " & Path.Combine(folder, "TeamViewerQS_es-idcCUSTOMID.exe")).WaitForExit()
-            form.IniciarTeamViewerToolStripMenuItem.PerformClick()
-            Assert.Contains("Se ha iniciado Teamviewer", Messages(form))
-            Pump(Function() Process.GetProcessesByName("TeamViewer").Length > 0, 10)
-            form.IniciarTeamViewerToolStripMenuItem.PerformClick()
-            Assert.Contains("Teamviewer ya se está ejecutando.", Messages(form))
-            form.SalirToolStripMenuItem.PerformClick()
+            Try
+                form.IniciarTeamViewerToolStripMenuItem.PerformClick()
+                Assert.Contains("Se ha iniciado Teamviewer", Messages(form))
+                Pump(Function()
+                         started = Process.GetProcessesByName("TeamViewer").Where(Function(p) Not others.Contains(p.Id)).ToArray()
+                         Return started.Length > 0
+                     End Function, 10)
+                form.IniciarTeamViewerToolStripMenuItem.PerformClick()
+                Assert.Contains("Teamviewer ya se está ejecutando.", Messages(form))
+                form.SalirToolStripMenuItem.PerformClick()
+            Finally
+                For Each p In started
+                    p.Kill()
+                Next
+            End Try
         End Using
     End Sub
 End Class

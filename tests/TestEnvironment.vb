@@ -1,21 +1,8 @@
 ''' <summary>
-''' Shared set-up: Mono's machine registry in a folder of the test run, and the repository's folders.
+''' Shared set-up: the repository's folders and the stand-ins' settings files. The run's own registry
+''' and settings folders come from the test project's run settings (MONO_REGISTRY_PATH, XDG_CONFIG_HOME).
 ''' </summary>
 Public Module TestEnvironment
-    Private ReadOnly _registry As String = InitRegistry()
-
-    Private Function InitRegistry() As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "security-tests-registry-" & Process.GetCurrentProcess().Id)
-        Directory.CreateDirectory(dir)
-        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", dir)
-        Return dir
-    End Function
-
-    ''' <summary>Points HKEY_LOCAL_MACHINE at the test run's own registry folder.</summary>
-    Public Sub UseTestRegistry()
-        Assert.Equal(_registry, Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"))
-    End Sub
-
     Public Function RepoPath(ParamArray parts As String()) As String
         Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         While Not File.Exists(Path.Combine(dir.FullName, "Security.sln"))

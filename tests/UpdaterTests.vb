@@ -8,10 +8,6 @@ Public Class UpdaterTests
     Private Const Uninstall As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\"
     Private ReadOnly _installed As New List(Of String)
 
-    Public Sub New()
-        UseTestRegistry()
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each key In _installed
             Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & key, False)

@@ -94,6 +94,7 @@ Public Class Planificador
     Private Sub Planificador_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' Eliminación de HotKey
         UnregisterHotKey(Me.Handle, HotkeysIDsEnum.LaunchTeamViewer)
+        NotifyIcon1.Dispose()
     End Sub
 
     Private Sub Planificador_Shown(sender As Object, e As EventArgs) Handles Me.Shown
@@ -164,17 +165,17 @@ Public Class Planificador
     Public Delegate Sub MessageHandlerCallback(ByVal sender As Object, ByVal message As String)
 
     Private Sub messageHandler(ByVal sender As Object, ByVal message As String)
-        ' NotifyIcon.Text takes at most 63 characters and throws beyond that.
-        NotifyIcon1.Text = message.Substring(0, Math.Min(63, message.Length))
-        ' For example "14:05:09 Planificador iniciado (Planificador)".
-        Dim s As String = String.Format("{0} {1} ({2})", Date.Now.ToString("HH:mm:ss"), message, sender.GetType.Name)
-        SimpleLog.Log(s)
-        ' Tasks may raise ShowMessage off the UI thread, so the list is only touched on the UI
-        ' thread.
+        ' Tasks may raise ShowMessage off the UI thread, so the tray icon, the log and the list are
+        ' only touched on the UI thread.
         If Me.lbMensajes.InvokeRequired Then
             Dim d As New MessageHandlerCallback(AddressOf messageHandler)
             Me.Invoke(d, New Object() {sender, message})
         Else
+            ' NotifyIcon.Text takes at most 63 characters and throws beyond that.
+            NotifyIcon1.Text = message.Substring(0, Math.Min(63, message.Length))
+            ' For example "14:05:09 Planificador iniciado (Planificador)".
+            Dim s As String = String.Format("{0} {1} ({2})", Date.Now.ToString("HH:mm:ss"), message, sender.GetType.Name)
+            SimpleLog.Log(s)
             ' Selecting the new entry scrolls to it. Only the last 100 entries are kept.
             lbMensajes.SelectedIndex = lbMensajes.Items.Add(s)
             While lbMensajes.Items.Count > 100

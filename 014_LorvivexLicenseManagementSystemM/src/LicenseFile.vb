@@ -7,7 +7,6 @@ Imports Lorvivex.LicenseManagementSystem.Misc.Main
 ''' </summary>
 Public Interface ILicenseFile
     ReadOnly Property RootNode As LicenseFileRootNode
-    ReadOnly Property DataNodes As List(Of LicenseFileDataNode)
     ''' <summary>
     ''' Loads the file; False when it is missing or not a licence file.
     ''' </summary>
@@ -15,15 +14,13 @@ Public Interface ILicenseFile
 End Interface
 
 ''' <summary>
-''' The licence file is a plain XML document written by the licence server:
-''' &lt;LicenseFile&gt;&lt;RootNode&gt;...&lt;/RootNode&gt;&lt;DataNodes&gt;&lt;LicenseFileDataNode&gt;...
+''' The licence file as an XML document: &lt;LicenseFile&gt;&lt;RootNode&gt;...&lt;/RootNode&gt;&lt;/LicenseFile&gt;
 ''' </summary>
 <XmlRoot("LicenseFile")>
 Public Class LicenseFile
     Implements ILicenseFile
 
     Public Property RootNode As LicenseFileRootNode Implements ILicenseFile.RootNode
-    Public Property DataNodes As New List(Of LicenseFileDataNode) Implements ILicenseFile.DataNodes
 
     Public Function Load(path As String) As Boolean Implements ILicenseFile.Load
         If Not File.Exists(path) Then Return False
@@ -32,7 +29,6 @@ Public Class LicenseFile
                 Dim read = DirectCast(New XmlSerializer(GetType(LicenseFile)).Deserialize(stream), LicenseFile)
                 If read.RootNode Is Nothing Then Return False
                 RootNode = read.RootNode
-                DataNodes = read.DataNodes
                 Return True
             End Using
         Catch ex As InvalidOperationException

@@ -7,9 +7,8 @@ Imports Lorvivex.LicenseManagementSystem.ServiceProxy.Lorvivex.LicenseManagement
 
 Namespace Controllers
     ''' <summary>
-    ''' The agent's licence logic over the licence file: a product may run, or update, when the file
-    ''' is for this computer and holds an entry for the product and its major version that has not
-    ''' expired. Without one, CanRunProgram asks the licence server for it.
+    ''' The agent's licence logic over the licence file that the licence server issues. Without a
+    ''' licence, CanRunProgram asks the licence server for one.
     ''' </summary>
     <Runtime.InteropServices.ComVisible(False)>
     Public Class XMLController
@@ -28,12 +27,12 @@ Namespace Controllers
 
         Public Function HaveIRight(ProductName As String, MayorVersion As Integer) As IResponse Implements IXMLController.HaveIRight
             LogModule.LogToFile("XMLController -> HaveIRight " & ProductName & " " & MayorVersion)
-            Return CheckLicense(ProductName, MayorVersion, Function(n) n.CaducityDate)
+            Return CheckLicense(ProductName)
         End Function
 
         Public Function CanUpdateProgram(ProductName As String, MayorVersion As Integer, IdProductMode As Integer) As IResponse Implements IXMLController.CanUpdateProgram
             LogModule.LogToFile("XMLController -> CanUpdateProgram " & ProductName & " " & MayorVersion)
-            Return CheckLicense(ProductName, MayorVersion, Function(n) n.UpdateDateLimit)
+            Return CheckLicense(ProductName)
         End Function
 
         Public Function GiveMeMyIdComputer() As IResponse Implements IXMLController.GiveMeMyIdComputer
@@ -138,10 +137,9 @@ Namespace Controllers
         End Function
 
         ''' <summary>
-        ''' The licence file must be for this computer and hold an entry for the product and major
-        ''' version whose limit (expiry or update date) has not passed.
+        ''' The licence file must be there, be readable and be for this computer.
         ''' </summary>
-        Private Function CheckLicense(ProductName As String, MayorVersion As Integer, limit As Func(Of Misc.Main.LicenseFileDataNode, Date?)) As IResponse
+        Private Function CheckLicense(ProductName As String) As IResponse
             Dim file = TryLoadLicenseFile()
             If file Is Nothing Then
                 Dim code = If(AgentConfig.Instance.LicenseFileDestinationPathList.Any(AddressOf IO.File.Exists), EnumResponseCode.Serialize, EnumResponseCode.LicenseFileNotFound)
@@ -150,16 +148,8 @@ Namespace Controllers
             If file.RootNode.UniqueIdComputer <> AgentConfig.Instance.IdUniqueComputer Then
                 Return ResponseStore.CreateIResponse(EnumResponseCode.ThisFileIsNotForMe, ProductName)
             End If
-            Dim entry = file.DataNodes.FirstOrDefault(
-                Function(n) String.Equals(n.ProgramName, ProductName, StringComparison.OrdinalIgnoreCase) AndAlso
-                            n.MayorVersion() = MayorVersion AndAlso
-                            (Not limit(n).HasValue OrElse limit(n).Value >= Date.Now))
-            If entry Is Nothing Then Return ResponseStore.CreateIResponse(EnumResponseCode.YouHaveNotRights, ProductName)
-            Return ResponseStore.CreateIResponseGranted(New LicenseCheckExecuteVersionInfo With {
-                .ExpireDate = If(entry.CaducityDate.HasValue, entry.CaducityDate.Value.ToString(), Nothing),
-                .LicenseType = entry.LicenseTypeName,
-                .ProductMode = entry.ProductMode,
-                .AdditionalData = entry.AdditionalData.Entries})
+            ' No entry is granted: the agent has no means to check the server's CounterKey of an entry.
+            Return ResponseStore.CreateIResponse(EnumResponseCode.YouHaveNotRights, ProductName)
         End Function
     End Class
 End Namespace
