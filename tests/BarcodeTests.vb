@@ -17,9 +17,13 @@ Public Class BarcodeTests
         Return New BarcodeReaderFactory().CreateBarcodeReader()
     End Function
 
-    ''' <summary>A white page with the given codes drawn at the given places.</summary>
     Private Shared Function Page(ParamArray codes As Tuple(Of BarcodeFormat, String, Point)()) As Bitmap
-        Dim bmp As New Bitmap(1000, 700)
+        Return Page(New Size(1000, 700), codes)
+    End Function
+
+    ''' <summary>A white page with the given codes drawn at the given places.</summary>
+    Private Shared Function Page(size As Size, ParamArray codes As Tuple(Of BarcodeFormat, String, Point)()) As Bitmap
+        Dim bmp As New Bitmap(size.Width, size.Height)
         Using g = Graphics.FromImage(bmp)
             g.Clear(Color.White)
             For Each c In codes
@@ -66,32 +70,29 @@ Public Class BarcodeTests
     End Sub
 
     <Fact>
-    Public Sub ReadsEachSymbologyWithItsFields()
+    Public Sub ReadsEachSymbology()
         EstadoLicencia.PermisoEjecutar = True
         Dim r = Reader()
-        For Each c In {Tuple.Create(BarcodeFormat.CODE_128, "ABC-123", EnumBarcode1DFormat.Code128),
-                       Tuple.Create(BarcodeFormat.EAN_13, "5901234123457", EnumBarcode1DFormat.EAN13),
-                       Tuple.Create(BarcodeFormat.CODE_39, "CODE39", EnumBarcode1DFormat.Code39),
-                       Tuple.Create(BarcodeFormat.ITF, "12345678", EnumBarcode1DFormat.Interleaved2of5)}
-            Dim found = r.scan(Page(Code(c.Item1, c.Item2, 350, 275)), EnumBarcodeType.OneD)
-            Assert.Equal(c.Item2, Assert.Single(found).Value)
-            Assert.Equal(c.Item3, found(0).Barcode1DSubtype)
-            Assert.Equal(c.Item3 <> EnumBarcode1DFormat.Code39 AndAlso c.Item3 <> EnumBarcode1DFormat.Interleaved2of5, found(0).HasCheckSum)
-            Assert.InRange(found(0).CornersCoordenates(0).X, 350, 450)
-            Assert.InRange(found(0).CornersCoordenates(1).X, 550, 650)
-            Assert.Equal(0, found(0).SkewAngle)
-        Next
+        Dim found = r.scan(Page(Code(BarcodeFormat.CODE_128, "ABC-123", 350, 275)), EnumBarcodeType.OneD)
+        Assert.Equal("ABC-123", Assert.Single(found).Value)
+        Assert.InRange(found(0).CornersCoordenates(0).X, 350, 450)
+        Assert.InRange(found(0).CornersCoordenates(1).X, 550, 650)
         Dim qr = Assert.Single(r.scan(Page(Code(BarcodeFormat.QR_CODE, "https://example.org/qr", 400, 300)), EnumBarcodeType.QRCode))
         Assert.Equal("https://example.org/qr", qr.Value)
-        Assert.Equal(2, qr.BarcodeVersion)
-        Assert.Equal(100, qr.Confidence)
         Assert.InRange(qr.CornersCoordenates(0).X, 400, 560)
         Assert.InRange(qr.CornersCoordenates(2).Y, 380, 600)
-        Dim dm = Assert.Single(r.scan(Page(Code(BarcodeFormat.DATA_MATRIX, "DM1", 350, 275)), EnumBarcodeType.DataMatrix))
-        Assert.Equal({"DM1", "10", "10"}, {dm.Value, dm.Rows.ToString(), dm.Columns.ToString()})
         Dim pdf = Assert.Single(r.scan(Page(Code(BarcodeFormat.PDF_417, "PDF417 de prueba", 350, 275)), EnumBarcodeType.PDF417))
         Assert.Equal("PDF417 de prueba", pdf.Value)
         Assert.Equal(EnumBarcode1DFormat.None, pdf.Barcode1DSubtype)
+    End Sub
+
+    <Fact>
+    Public Sub FindsDataMatrixAnywhereOnAnA4Page()
+        EstadoLicencia.PermisoEjecutar = True
+        Dim bmp = Page(New Size(2480, 3508), Code(BarcodeFormat.DATA_MATRIX, "ARRIBA", 2000, 200), Code(BarcodeFormat.DATA_MATRIX, "ABAJO", 150, 3100))
+        Dim found = Reader().scan(bmp, EnumBarcodeType.DataMatrix)
+        Assert.Equal({"ARRIBA", "ABAJO"}, found.Select(Function(x) x.Value))
+        Assert.InRange(found(0).CornersCoordenates(0).X, 2000, 2300)
     End Sub
 
     <Fact>

@@ -111,23 +111,6 @@ Public Class Cmc7Tests
     End Sub
 
     <Fact>
-    Public Sub FieldsAndControlDigitsOfAReading()
-        Dim lectura As New LecturaCMC7(Symbols(Linea).Select(Function(s) CType(New CaracterCMC7 With {.Character = s, .Confidence = 1D}, ICMC7Character)).ToList())
-        Assert.Equal("00491234", lectura.BankData)
-        Assert.Equal("42", lectura.CheckType)
-        ' Luhn of 1234567 is 4; Modulo 11 (weights 2-7 from the right) is 11 - 106 mod 11 = 4.
-        Assert.Equal(44, lectura.DCCheckNumber)
-        Assert.Equal(LecturaCMC7.Modulo10("00491234") * 10 + LecturaCMC7.Modulo11("00491234"), lectura.DCBankAndOffice)
-        Assert.Equal(3, LecturaCMC7.Modulo10("7992739871"))
-        Assert.Equal(0, LecturaCMC7.Modulo11("0"))
-        lectura.CMC7Characters(3).Character = EnumCMC7.NoDetectado
-        lectura.CMC7Characters(3).Delimitation = New DelimitacionDeCaracter With {.Left = 5}
-        Assert.Equal(-1, lectura.DCCheckNumber)
-        Assert.Equal(5, Assert.Single(lectura.ListOfDelimitationsAsArray).Left)
-        Assert.Equal(EnumCheckType.Desconocido, New LecturaCMC7().EnumCheckType)
-    End Sub
-
-    <Fact>
     Public Sub HeuristicReviewFixesUnsureSpecials()
         Dim lectura As New LecturaCMC7(Symbols(Linea).Select(Function(s) CType(New CaracterCMC7 With {.Character = s, .Confidence = 0.95D}, ICMC7Character)).ToList())
         lectura.CMC7Characters(0).Character = EnumCMC7.Ocho

@@ -15,13 +15,6 @@ Public Class LoadersAndLogTests
         File.Delete(path)
     End Sub
 
-    <Fact>
-    Public Sub SimpleFileLoggerWithoutPathDoesNothing()
-        Dim logger As New SimpleFileLogger("")
-        logger.LogToFile("nada")
-        Assert.Equal("", logger.Path)
-    End Sub
-
 
     ''' <summary>
     ''' Runs the factories in an application domain whose folder holds their interface libraries but

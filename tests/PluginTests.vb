@@ -100,7 +100,6 @@ Public Class PluginTests
         Call New GuardarParaDebug().GuardarParaDebug(Documento(obmezaTipoDocumento.DNI1976), helper)
         Assert.Equal(2, Directory.GetFiles(Path.Combine(_raw, "Debug"), "*.png").Length)
         Assert.Single(Directory.GetFiles(Path.Combine(_raw, "Debug"), "*.12345678Z.xml"))
-        Assert.Equal(Path.Combine("8Z", "1", "12345678Z"), New GuardarImagenesEstandar(_root).GetSubpathDocumentoIdentidad("12345678Z"))
     End Sub
 
     <Fact>

@@ -11,9 +11,7 @@ Public Class CaracterCMC7
 
     Public ReadOnly Property Value As String Implements ICMC7Character.Value
         Get
-            Dim texto As String = Nothing
-            If ConfigMostrarCaracteres.ConfiguracionMostrarCaracteres.TryGetValue(Character, texto) Then Return texto
-            Return ConfigMostrarCaracteres.ConfiguracionMostrarCaracteres(EnumCMC7.NoDetectado)
+            Return ConfigMostrarCaracteres.ConfiguracionMostrarCaracteres(Character)
         End Get
     End Property
 End Class

@@ -108,7 +108,8 @@ Public Class LecturaCMC7
     ''' </summary>
     Public ReadOnly Property DCAccountNumber As Integer Implements ICMC7Read.DCAccountNumber
         Get
-            Dim cuenta = AccountNumber, codigo = IdentificationCode
+            Dim cuenta = AccountNumber
+            Dim codigo = IdentificationCode
             If Not EsNumero(cuenta) OrElse Not EsNumero(codigo) Then Return -1
             Return Modulo10(cuenta) * 100 + CInt(cuenta.Substring(0, 1)) * 10 + CInt(codigo.Substring(0, 1))
         End Get
@@ -150,7 +151,7 @@ Public Class LecturaCMC7
         Return Modulo10(cadena) * 10 + Modulo11(cadena)
     End Function
 
-    Friend Shared Function Modulo10(cadena As String) As Integer
+    Private Shared Function Modulo10(cadena As String) As Integer
         Dim suma = 0
         For i = 0 To cadena.Length - 1
             Dim d = CInt(cadena(cadena.Length - 1 - i).ToString()) * If(i Mod 2 = 0, 2, 1)
@@ -159,7 +160,7 @@ Public Class LecturaCMC7
         Return (10 - suma Mod 10) Mod 10
     End Function
 
-    Friend Shared Function Modulo11(cadena As String) As Integer
+    Private Shared Function Modulo11(cadena As String) As Integer
         Dim suma = 0
         For i = 0 To cadena.Length - 1
             suma += CInt(cadena(cadena.Length - 1 - i).ToString()) * (2 + i Mod 6)

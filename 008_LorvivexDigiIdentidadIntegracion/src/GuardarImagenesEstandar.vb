@@ -43,7 +43,7 @@ Public Class GuardarImagenesEstandar
     Private Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias _
         "WritePrivateProfileStringA" (
     ByVal lpApplicationName As String,
-    <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpKeyName As String,
+    ByVal lpKeyName As String,
     <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpString As String,
     ByVal lpFileName As String) As Integer
 

@@ -8,9 +8,9 @@ Imports Microsoft.Win32
 Public Class NET4Task
     Inherits LorvivexTaskBase
 
-    Friend Const Instalador As String = "dotNetFx40_Full_x86_x64.exe"
+    Private Const Instalador As String = "dotNetFx40_Full_x86_x64.exe"
 
-    Friend Shared Function Net4Instalado() As Boolean
+    Private Shared Function Net4Instalado() As Boolean
         Return CInt(If(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full", "Install", 0), 0)) = 1
     End Function
 
@@ -40,7 +40,8 @@ Public Class ChangeInstallationGuidTask
 
     Protected Overrides Sub DoRealWork()
         Dim nuevo = Guid.NewGuid().ToString("B").ToUpper()
-        Call New ClsConfigUtl().EstablecerInstallationGUID(nuevo)
+        Dim config As New ClsConfigUtl()
+        config.EstablecerInstallationGUID(nuevo)
         RaiseShowMessageEvent(Me, "Nuevo GUID de instalación " & nuevo)
         NextExecutionTime = Now.AddMinutes(IntervalInMinutes)
     End Sub

@@ -78,7 +78,7 @@ End Class
 ''' </summary>
 Public Class EstadisiticasSVED
     Public Sub NavegarURLUser(validador As ValidarLicenciaSVED)
-        If validador Is Nothing OrElse Not validador.ValidarLicenicaSVED() OrElse basConf.UrlEstadisticas = "" Then Return
+        If Not validador.ValidarLicenicaSVED() OrElse basConf.UrlEstadisticas = "" Then Return
         Process.Start(basConf.UrlEstadisticas)
     End Sub
 End Class

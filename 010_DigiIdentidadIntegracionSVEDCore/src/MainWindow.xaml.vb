@@ -309,7 +309,6 @@ Public Class MainWindow
 
             If String.IsNullOrEmpty(RutaDestino) Then
                 MessageBox.Show("Ruta Informe destino Informe no encontrada " & vbCr & RutaDestino, "No se ha encontrado el destino del informe.", MessageBoxButton.OK, MessageBoxImage.Information)
-                Exit Sub
             End If
 
             ' Any existing PDF is deleted first so the download writes a fresh file. If the delete

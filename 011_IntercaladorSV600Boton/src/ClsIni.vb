@@ -33,8 +33,8 @@ Public Class ClsIni
     Private Declare Function WritePrivateProfileString Lib "kernel32" _
          Alias "WritePrivateProfileStringA" _
     (ByVal lpApplicationName As String, _
-     <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpKeyName As String, _
-     <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpString As String, _
+     ByVal lpKeyName As String, _
+     ByVal lpString As String, _
      ByVal lpFileName As String) As Int32
 #End Region
 

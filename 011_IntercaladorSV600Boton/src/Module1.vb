@@ -49,9 +49,9 @@ Module Module1
 
     Public Function formarLineaDeArgumentos(listaDearchivos As List(Of String)) As String
         Dim concatenador As New System.Text.StringBuilder
-        ' Paths are not quoted and each gets a trailing space, e.g. {"C:\a.tif","C:\b.tif"}
-        ' becomes "C:\a.tif C:\b.tif ". An empty list gives "".
-        listaDearchivos.ForEach(Sub(x) concatenador.Append(x + " "))
+        ' Each path is quoted and gets a trailing space, e.g. {"C:\a.tif","C:\My b.tif"}
+        ' becomes ""C:\a.tif" "C:\My b.tif" ". An empty list gives "".
+        listaDearchivos.ForEach(Sub(x) concatenador.Append("""" + x + """ "))
         Dim resultado As String = concatenador.ToString()
         Return resultado
     End Function

@@ -284,7 +284,6 @@ Namespace Lorvivex.DigiIdentidad.Repositorio
 
         Public Function ObtenerObjetoDocumentoIdentiad(numero As String) As Core.obmezaDocumentoIdentidad
             Dim xml = Path.Combine(RutaCarpetaDocumento, numero & ".xml")
-            If Not File.Exists(xml) Then Return New Core.obmezaDocumentoIdentidad With {.NumeroDocumento = numero, .RutaImagenAnverso = RutaImagenAnverso, .RutaImagenReverso = RutaImagenoReverso}
             Using stream As New FileStream(xml, FileMode.Open, FileAccess.Read)
                 Return DirectCast(New XmlSerializer(GetType(Core.obmezaDocumentoIdentidad)).Deserialize(stream), Core.obmezaDocumentoIdentidad)
             End Using

@@ -67,15 +67,17 @@ Namespace GdPicture9
             BarcodeFormat.EAN_8, BarcodeFormat.UPC_A, BarcodeFormat.UPC_E}
 
         ''' <summary>
-        ''' ECC 200 Data Matrix sizes (rows, columns) by their number of data codewords.
+        ''' ECC 200 Data Matrix sizes (columns, rows) by their number of data codewords, square and
+        ''' rectangular apart: some counts are in both.
         ''' </summary>
         Private Shared ReadOnly DataMatrixSizes As New Dictionary(Of Integer, Size) From {
             {3, New Size(10, 10)}, {5, New Size(12, 12)}, {8, New Size(14, 14)}, {12, New Size(16, 16)}, {18, New Size(18, 18)},
             {22, New Size(20, 20)}, {30, New Size(22, 22)}, {36, New Size(24, 24)}, {44, New Size(26, 26)}, {62, New Size(32, 32)},
             {86, New Size(36, 36)}, {114, New Size(40, 40)}, {144, New Size(44, 44)}, {174, New Size(48, 48)}, {204, New Size(52, 52)},
             {280, New Size(64, 64)}, {368, New Size(72, 72)}, {456, New Size(80, 80)}, {576, New Size(88, 88)}, {696, New Size(96, 96)},
-            {816, New Size(104, 104)}, {1050, New Size(120, 120)}, {1304, New Size(132, 132)}, {1558, New Size(144, 144)},
-            {10, New Size(32, 8)}, {16, New Size(26, 12)}, {32, New Size(36, 16)}, {49, New Size(48, 16)}}
+            {816, New Size(104, 104)}, {1050, New Size(120, 120)}, {1304, New Size(132, 132)}, {1558, New Size(144, 144)}}
+        Private Shared ReadOnly DataMatrixRectangularSizes As New Dictionary(Of Integer, Size) From {
+            {5, New Size(18, 8)}, {10, New Size(32, 8)}, {16, New Size(26, 12)}, {22, New Size(36, 12)}, {32, New Size(36, 16)}, {49, New Size(48, 16)}}
 
         Private ReadOnly _oneD As New List(Of Found)
         Private ReadOnly _qr As New List(Of Found)
@@ -84,7 +86,9 @@ Namespace GdPicture9
 
         ''' <summary>
         ''' Decodes the image (or its region of interest) for the given formats. ScanMode 1 (quality)
-        ''' tries harder; expectedItems above 0 limits the number of results.
+        ''' tries harder; expectedItems above 0 limits the number of results. ZXing finds a Data Matrix
+        ''' only at the centre of what it is handed, so a part of the area centred on each cluster of
+        ''' dark pixels is decoded too, and each value is kept once.
         ''' </summary>
         Private Function Decode(id As Integer, formats As IList(Of BarcodeFormat), scanMode As Integer, expectedItems As Integer, into As List(Of Found),
                                 Optional accept As Func(Of Found, Boolean) = Nothing) As GdPictureStatus
@@ -96,25 +100,80 @@ Namespace GdPicture9
                 _status = GdPictureStatus.InvalidParameter
                 Return _status
             End If
-            Dim results As Result()
+            Dim results As New List(Of Found)
             SyncLock bmp
-                Using part = bmp.Clone(area, Imaging.PixelFormat.Format32bppArgb)
-                    Dim reader As New BarcodeReader With {.AutoRotate = scanMode = 1}
-                    reader.Options.PossibleFormats = formats
-                    reader.Options.TryHarder = scanMode = 1
-                    results = reader.DecodeMultiple(part)
+                Using whole = bmp.Clone(area, Imaging.PixelFormat.Format32bppArgb)
+                    Dim parts As New List(Of Rectangle) From {New Rectangle(Point.Empty, area.Size)}
+                    If formats.Contains(BarcodeFormat.DATA_MATRIX) Then parts.AddRange(AroundDarkClusters(whole))
+                    For Each window In parts
+                        Using part = whole.Clone(window, Imaging.PixelFormat.Format32bppArgb)
+                            Dim reader As New BarcodeReader()
+                            reader.Options.PossibleFormats = formats
+                            reader.Options.TryHarder = scanMode = 1
+                            For Each r In If(reader.DecodeMultiple(part), {})
+                                If window.Location.IsEmpty OrElse Not results.Any(Function(f) f.Value = r.Text) Then
+                                    results.Add(ToFound(r, area.Location + CType(window.Location, Size)))
+                                End If
+                            Next
+                        End Using
+                    Next
                 End Using
             End SyncLock
-            If results IsNot Nothing Then
-                For Each r In results.OrderBy(Function(x) x.ResultPoints.Min(Function(p) p.Y)).ThenBy(Function(x) x.ResultPoints.Min(Function(p) p.X))
-                    Dim f = ToFound(r, area.Location)
-                    If accept IsNot Nothing AndAlso Not accept(f) Then Continue For
-                    into.Add(f)
-                    If expectedItems > 0 AndAlso into.Count >= expectedItems Then Exit For
-                Next
-            End If
+            For Each f In results.OrderBy(Function(x) x.Corners(0).Y).ThenBy(Function(x) x.Corners(0).X)
+                If accept IsNot Nothing AndAlso Not accept(f) Then Continue For
+                into.Add(f)
+                If expectedItems > 0 AndAlso into.Count >= expectedItems Then Exit For
+            Next
             _status = GdPictureStatus.OK
             Return _status
+        End Function
+
+        ''' <summary>
+        ''' Parts of an image centred on each cluster of dark pixels (4-pixel cells, touching ones
+        ''' joined), twice as wide and high as the cluster where the image allows. Clusters under 3
+        ''' cells a side are left out.
+        ''' </summary>
+        Private Shared Function AroundDarkClusters(bmp As Bitmap) As List(Of Rectangle)
+            Const cell = 4
+            Dim px = Pixels(bmp)
+            Dim cols = (bmp.Width + cell - 1) \ cell
+            Dim rows = (bmp.Height + cell - 1) \ cell
+            Dim dark(cols * rows - 1) As Boolean
+            For i = 0 To px.Length - 1
+                If Luma(px(i)) < 128 Then dark(((i \ bmp.Width) \ cell) * cols + (i Mod bmp.Width) \ cell) = True
+            Next
+            Dim windows As New List(Of Rectangle)
+            Dim seen(dark.Length - 1) As Boolean
+            For start = 0 To dark.Length - 1
+                If Not dark(start) OrElse seen(start) Then Continue For
+                seen(start) = True
+                Dim pending As New Stack(Of Integer)({start})
+                Dim left = cols, top = rows, right = 0, bottom = 0
+                While pending.Count > 0
+                    Dim c = pending.Pop()
+                    Dim cx = c Mod cols
+                    Dim cy = c \ cols
+                    left = Math.Min(left, cx)
+                    right = Math.Max(right, cx + 1)
+                    top = Math.Min(top, cy)
+                    bottom = Math.Max(bottom, cy + 1)
+                    For ny = Math.Max(cy - 1, 0) To Math.Min(cy + 1, rows - 1)
+                        For nx = Math.Max(cx - 1, 0) To Math.Min(cx + 1, cols - 1)
+                            If dark(ny * cols + nx) AndAlso Not seen(ny * cols + nx) Then
+                                seen(ny * cols + nx) = True
+                                pending.Push(ny * cols + nx)
+                            End If
+                        Next
+                    Next
+                End While
+                If right - left < 3 OrElse bottom - top < 3 Then Continue For
+                Dim box = Rectangle.Intersect(New Rectangle(left * cell, top * cell, (right - left) * cell, (bottom - top) * cell), New Rectangle(Point.Empty, bmp.Size))
+                ' The same margin on both sides keeps the cluster at the centre.
+                Dim padX = Math.Min(box.Width \ 2, Math.Min(box.Left, bmp.Width - box.Right))
+                Dim padY = Math.Min(box.Height \ 2, Math.Min(box.Top, bmp.Height - box.Bottom))
+                windows.Add(Rectangle.Inflate(box, padX, padY))
+            Next
+            Return windows
         End Function
 
         Private Shared Function ToFound(r As Result, offset As Point) As Found
@@ -133,7 +192,8 @@ Namespace GdPicture9
                     f.Version = QRVersion(r)
                 Case BarcodeFormat.DATA_MATRIX
                     Dim size As Size
-                    If r.RawBytes IsNot Nothing AndAlso DataMatrixSizes.TryGetValue(r.RawBytes.Length, size) Then
+                    Dim wide = xs.Max() - xs.Min() > 1.5 * (ys.Max() - ys.Min())
+                    If r.RawBytes IsNot Nothing AndAlso If(wide, DataMatrixRectangularSizes, DataMatrixSizes).TryGetValue(r.RawBytes.Length, size) Then
                         f.Rows = size.Height
                         f.Columns = size.Width
                     End If

@@ -13,7 +13,6 @@ Namespace GdPicture9
     Public Enum BitonalReduction
         Threshold = 0
         FloydSteinberg = 1
-        Stucki = 2
     End Enum
 
     ''' <summary>

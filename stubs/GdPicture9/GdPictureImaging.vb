@@ -10,17 +10,16 @@ Namespace GdPicture9
         OK = 0
         GenericError = 1
         InvalidParameter = 2
-        OutOfMemory = 3
         FileNotFound = 10
         ImageNotFound = 11
     End Enum
 
     ''' <summary>
-    ''' Keys are accepted; the stand-in needs none to work.
+    ''' The stand-in checks no key, so it accepts none; it needs none to work.
     ''' </summary>
     Public Class LicenseManager
         Public Function RegisterKEY(key As String) As Boolean
-            Return True
+            Return False
         End Function
     End Class
 

@@ -162,6 +162,3 @@ Namespace Lorvivex.LicenseManagementSystem.ServiceProxy.Lorvivex.LicenseManageme
         Public Property Message As String
     End Class
 End Namespace
-
-Namespace Lorvivex.LicenseManagementSystem.ServiceProxy.Lorvivex.LicenseManagementSystem.ServiceLayerContract.Interfaces
-End Namespace

@@ -14,8 +14,13 @@ Namespace Lorvivex.Math.Metrics
             Dim n = System.Math.Min(x.Length, y.Length)
             Dim sx, sy, sxx, syy, sxy As Double
             For i = 0 To n - 1
-                Dim a = If(x(i), 1.0, 0.0), b = If(y(i), 1.0, 0.0)
-                sx += a : sy += b : sxx += a * a : syy += b * b : sxy += a * b
+                Dim a = If(x(i), 1.0, 0.0)
+                Dim b = If(y(i), 1.0, 0.0)
+                sx += a
+                sy += b
+                sxx += a * a
+                syy += b * b
+                sxy += a * b
             Next
             Dim den = System.Math.Sqrt((n * sxx - sx * sx) * (n * syy - sy * sy))
             If den = 0 Then Return 0

@@ -31,13 +31,9 @@ Namespace Main
 
         Public Function GetMarketingComponentVersion(component As OfficeComponent, method As MethodOfExtraction) As String Implements IOfficeInfoExtractor.GetMarketingComponentVersion
             Dim curVer As String = Nothing
-            Try
-                Using key = Registry.ClassesRoot.OpenSubKey(component.ToString() & ".Application\CurVer", False)
-                    If key IsNot Nothing Then curVer = CStr(key.GetValue(""))
-                End Using
-            Catch ex As Exception
-                curVer = Nothing
-            End Try
+            Using key = Registry.ClassesRoot.OpenSubKey(component.ToString() & ".Application\CurVer", False)
+                If key IsNot Nothing Then curVer = CStr(key.GetValue(""))
+            End Using
             If String.IsNullOrEmpty(curVer) Then Return NotInstalled
             ' CurVer is "Word.Application.16": the last part is the internal version.
             Dim version As Integer
