@@ -74,37 +74,26 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
-    Public Sub MissingValuesGetThePicturesFolderAndAFakeExecutable()
-        DigiIdentidad("ScanSnap_IX500", "")
-        Dim perfil As New NuevoPerfil With {.PathDeInstalacion = NewTempFolder()}
-        Dim recolector As New ManejadorEstadoDigiIdentidad()
-        Assert.True(recolector.ObtenerDigiIdentidad())
-        perfil.EstadoDigiIdentidad.EscanerSelecionado = recolector.ObtenerEscanerDigiIdentidad()
-        perfil.EstadoDigiIdentidad.CarpetaSinProcesar = recolector.ObtenerCarpetaSinProcesar()
-        perfil.EstadoDigiIdentidad.RutaEjecutableDigiIdentidad = recolector.ObtenerEjecutableDigiIdentidad()
-        Assert.Equal("IX500", perfil.EstadoDigiIdentidad.EscanerSelecionado)
-        Assert.Null(perfil.EstadoDigiIdentidad.RutaEjecutableDigiIdentidad)
-
-        Dim rellena As New EstablecerValoresNoObtenidos(perfil)
-        Assert.False(rellena.exitProgram)
-        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.MyPictures), perfil.EstadoDigiIdentidad.CarpetaSinProcesar)
-        Assert.Equal(Path.Combine(perfil.PathDeInstalacion, "fakeExe", "fExe.exe"), perfil.EstadoDigiIdentidad.RutaEjecutableDigiIdentidad)
-        Assert.True(File.Exists(perfil.EstadoDigiIdentidad.RutaEjecutableDigiIdentidad))
-
+    Public Sub UnknownScannerIsChosenAndMissingValuesAreFilled()
+        StartScanSnapManager()
         DigiIdentidad("ScanSnap_Nuevo", "")
-        Assert.Null(recolector.ObtenerEscanerDigiIdentidad())
+        Dim chooser = WhenShown(Of VentanaSeleccionEscaner)(Sub(f)
+                                                                f.ComboBox1.SelectedIndex = 1
+                                                                f.ButtonOK.PerformClick()
+                                                            End Sub)
+        Using form As New fMain()
+            form.Show()
+            Assert.True(chooser.Wait(0))
+            Dim fake = Path.Combine(_profiles, "fakeExe", "fExe.exe")
+            Assert.Equal({"IX500", "IX500", Environment.GetFolderPath(Environment.SpecialFolder.MyPictures), fake},
+                         {form.TextBoxNombrePerfil.Text, form.TextBoxEscanerSeleccionado.Text, form.TextBoxRutaCarpetaSinProcesar.Text, form.TextBoxRutaEjecutable.Text})
+            Assert.True(File.Exists(fake))
+            Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.MyPictures), New IntercaladorSV600Boton.ClsIni(Path.Combine(_profiles, "IX500.ini")).ReadEntry_Base("Scanning", "SaveFolder"))
+        End Using
     End Sub
 
     <Fact>
-    Public Sub ScannerChooserReturnsTheChoiceOrCancel()
-        WhenShown(Of VentanaSeleccionEscaner)(Sub(f)
-                                                  f.ComboBox1.SelectedIndex = 1
-                                                  f.ButtonOK.PerformClick()
-                                              End Sub)
-        Using chooser As New VentanaSeleccionEscaner([Enum].GetNames(GetType(EnumeradoDeEscaneres)))
-            Assert.Equal(DialogResult.OK, chooser.ShowDialog())
-            Assert.Equal("IX500", chooser.EscanerSeleccionado)
-        End Using
+    Public Sub ScannerChooserCancelled()
         WhenShown(Of VentanaSeleccionEscaner)(Sub(f) f.ButtonCancelar.PerformClick())
         Using chooser As New VentanaSeleccionEscaner({"S300"})
             Assert.Equal(DialogResult.Cancel, chooser.ShowDialog())

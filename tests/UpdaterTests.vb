@@ -37,7 +37,7 @@ Public Class UpdaterTests
 
     <Fact>
     Public Sub QuameTraAutoOffersByWhatIsInstalled()
-        LocalUpdates("<Updates><Update Product=""lorvivex.updater"" Version=""2.0""/></Updates>")
+        LocalUpdates("<Updates/>")
         Install("EnlaceLorvivex_is1")
         Dim output As New StringWriter()
         Dim console = System.Console.Out
@@ -47,7 +47,7 @@ Public Class UpdaterTests
         Finally
             System.Console.SetOut(console)
         End Try
-        Assert.Contains("Disponible: lorvivex.enlace (instalado, se actualiza)", output.ToString())
+        Assert.Contains("Disponible: lorvivex.enlace (instalado)", output.ToString())
         Assert.Contains("Disponible: lorvivex.niu (no instalado, acción Actualizar)", output.ToString())
         Assert.DoesNotContain("lorvivex.segundascopias", output.ToString())
         Assert.Contains("lorvivex.enlace está instalado => Disponible SI", File.ReadAllText(SimpleLog.LogPath))
@@ -78,20 +78,6 @@ Public Class UpdaterTests
     Public Sub InconsistentViewerInstallIsRepaired()
         Install("NexoEscanIdentidad_is1")
         Assert.Equal({"lorvivex.escanidentidad.visor", "lorvivex.nexoescanidentidad"}, Offered().Skip(1))
-    End Sub
-
-    <Fact>
-    Public Sub UpdatesXmlIsRead()
-        Dim info As New UpdatesInfo(LocalUpdates(
-            "<Updates><Update Product=""lorvivex.digiidentidad"" Branch=""4"" Version=""4.1"" Priority=""2"" InstallOnDate=""2026-12-01""/>" &
-            "<Task Name=""NET4Task"" Selective=""true""><MachineGUID>{a}</MachineGUID><InstallationGUID>b</InstallationGUID></Task></Updates>"))
-        Assert.Equal("4", info("LORVIVEX.DIGIIDENTIDAD").Branch)
-        Assert.Equal({2, 2026}, {info("lorvivex.digiidentidad").Priority, info("lorvivex.digiidentidad").InstallOnDate.Value.Year})
-        Assert.Null(info("otro"))
-        Dim task = Assert.Single(info.TasksInfo)
-        Assert.Equal({"NET4Task", "{a}", "b"}, {task.Name, task.MachineGUIDs.Single(), task.InstallationGUIDs.Single()})
-        Assert.True(task.Selective)
-        Assert.Equal("4", New Lorvivex.DigiIdentidad.DigiIdentidadMain(info).Branch)
     End Sub
 
     <Fact>

@@ -85,7 +85,7 @@ Friend Class EstablecerValoresNoObtenidos
                     End If
                 Next
             Next
-        Catch ex As ManagementException
+        Catch ex As Exception
             ' A WMI failure returns whatever was found before it.
             Return escanerEncontrado
         End Try

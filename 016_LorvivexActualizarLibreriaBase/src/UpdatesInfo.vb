@@ -3,10 +3,9 @@ Imports System.Net
 Imports System.Xml.Linq
 
 ''' <summary>
-''' Lookup of the offered update of a product by its id.
+''' The update information that the product descriptors are built with.
 ''' </summary>
 Public Interface IHashUpdateInfo
-    Default ReadOnly Property Item(productID As String) As UpdateInfo
 End Interface
 
 ''' <summary>
@@ -21,9 +20,8 @@ Public Class TaskInfo
 End Class
 
 ''' <summary>
-''' The updates XML:
+''' The updates XML, of which the scheduler's tasks are read:
 ''' &lt;Updates&gt;
-'''   &lt;Update Product="" Branch="" Version="" SetupUrl="" Hash="" InstallOnDate="yyyy-MM-dd" Priority="0"/&gt;
 '''   &lt;Task Name="" Selective="true"&gt;&lt;MachineGUID&gt;…&lt;/MachineGUID&gt;&lt;InstallationGUID&gt;…&lt;/InstallationGUID&gt;&lt;/Task&gt;
 ''' &lt;/Updates&gt;
 ''' </summary>
@@ -32,19 +30,10 @@ Public Class UpdatesInfo
 
     Public Shared ReadOnly Property DefaultPath As String = Path.Combine(QuameTraConfig.Folder, "Updates.xml")
 
-    Public Property Updates As New List(Of UpdateInfo)
     Public Property TasksInfo As New List(Of TaskInfo)
 
     Public Sub New(path As String)
         Dim root = XDocument.Load(path).Root
-        For Each u In root.Elements("Update")
-            Dim fecha As Date
-            Updates.Add(New UpdateInfo With {
-                .Product = CStr(u.Attribute("Product")), .Branch = If(CStr(u.Attribute("Branch")), ""),
-                .Version = If(CStr(u.Attribute("Version")), ""), .SetupUrl = If(CStr(u.Attribute("SetupUrl")), ""),
-                .Hash = If(CStr(u.Attribute("Hash")), ""), .Priority = If(CType(u.Attribute("Priority"), Integer?), 0),
-                .InstallOnDate = If(Date.TryParse(CStr(u.Attribute("InstallOnDate")), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, fecha), fecha, CType(Nothing, Date?))})
-        Next
         For Each t In root.Elements("Task")
             TasksInfo.Add(New TaskInfo With {
                 .Name = CStr(t.Attribute("Name")), .Selective = If(CType(t.Attribute("Selective"), Boolean?), False),
@@ -52,15 +41,6 @@ Public Class UpdatesInfo
                 .InstallationGUIDs = t.Elements("InstallationGUID").Select(Function(e) e.Value).ToList()})
         Next
     End Sub
-
-    ''' <summary>
-    ''' The update offered for a product, or Nothing.
-    ''' </summary>
-    Default Public ReadOnly Property Item(productID As String) As UpdateInfo Implements IHashUpdateInfo.Item
-        Get
-            Return Updates.FirstOrDefault(Function(u) String.Equals(u.Product, productID, StringComparison.OrdinalIgnoreCase))
-        End Get
-    End Property
 
     ''' <summary>
     ''' Downloads the updates XML from the address in the updater's configuration (any address

@@ -20,7 +20,7 @@ Module Program
         Dim productos As New ProductosClass(New UpdatesInfo(UpdatesInfo.DefaultPath))
         productos.UpdateListaMostrar()
         For Each producto In productos.ListaMostrar
-            Informar("Disponible: " & producto.ProductID & If(producto.EstaInstalado(), " (instalado, se actualiza)", " (no instalado, acción " & producto.AccionSiNoInstalado.ToString() & ")"))
+            Informar("Disponible: " & producto.ProductID & If(producto.EstaInstalado(), " (instalado)", " (no instalado, acción " & producto.AccionSiNoInstalado.ToString() & ")"))
         Next
         Return 0
     End Function

@@ -122,22 +122,12 @@ End Namespace
 Namespace Lorvivex.DigiIdentidad
     Public Class DigiIdentidadMain
         Inherits LibreriaBaseMain
-        Private ReadOnly _updates As IHashUpdateInfo
 
         Public Sub New(updates As IHashUpdateInfo)
-            _updates = updates
         End Sub
 
         Public Overrides ReadOnly Property ProductID As String = "lorvivex.digiidentidad"
         Public Overrides ReadOnly Property UninstallKey As String = "DigiIdentidad_is1"
-
-        ''' <summary>The branch of the update offered for DigiIdentidad.</summary>
-        Public Overrides ReadOnly Property Branch As String
-            Get
-                Dim update = If(_updates Is Nothing, Nothing, _updates(ProductID))
-                Return If(update Is Nothing, String.Empty, update.Branch)
-            End Get
-        End Property
 
         ''' <summary>The major version of the installed DigiIdentidad (DisplayVersion), "0" when absent.</summary>
         Public ReadOnly Property InstalledBranch As String
