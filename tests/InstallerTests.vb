@@ -37,7 +37,7 @@ Public Class InstallerTests
 
     <Fact>
     Public Sub StopsWhenScanSnapManagerIsNotRunning()
-        Assert.Empty(Process.GetProcessesByName("PfuSsMon"))
+        Assert.True(Process.GetProcessesByName("PfuSsMon").Length = 0, "ScanSnap Manager (PfuSsMon) runs on this machine: this branch cannot be reached")
         Dim message As String = Nothing
         Dim closer = WhenShown(Of Form)(Sub(f)
                                             message = f.GetType().Name
