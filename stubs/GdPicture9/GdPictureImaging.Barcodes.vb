@@ -103,20 +103,21 @@ Namespace GdPicture9
             Dim results As New List(Of Found)
             SyncLock bmp
                 Using whole = bmp.Clone(area, Imaging.PixelFormat.Format32bppArgb)
-                    Dim parts As New List(Of Rectangle) From {New Rectangle(Point.Empty, area.Size)}
-                    If formats.Contains(BarcodeFormat.DATA_MATRIX) Then parts.AddRange(AroundDarkClusters(whole))
-                    For Each window In parts
-                        Using part = whole.Clone(window, Imaging.PixelFormat.Format32bppArgb)
-                            Dim reader As New BarcodeReader()
-                            reader.Options.PossibleFormats = formats
-                            reader.Options.TryHarder = scanMode = 1
-                            For Each r In If(reader.DecodeMultiple(part), {})
-                                If window.Location.IsEmpty OrElse Not results.Any(Function(f) f.Value = r.Text) Then
-                                    results.Add(ToFound(r, area.Location + CType(window.Location, Size)))
-                                End If
-                            Next
-                        End Using
+                    Dim reader As New BarcodeReader()
+                    reader.Options.PossibleFormats = formats
+                    reader.Options.TryHarder = scanMode = 1
+                    For Each r In If(reader.DecodeMultiple(whole), {})
+                        results.Add(ToFound(r, area.Location))
                     Next
+                    If formats.Contains(BarcodeFormat.DATA_MATRIX) Then
+                        For Each window In AroundDarkClusters(whole)
+                            Using part = whole.Clone(window, Imaging.PixelFormat.Format32bppArgb)
+                                For Each r In If(reader.DecodeMultiple(part), {})
+                                    If Not results.Any(Function(f) f.Value = r.Text) Then results.Add(ToFound(r, area.Location + CType(window.Location, Size)))
+                                Next
+                            End Using
+                        Next
+                    End If
                 End Using
             End SyncLock
             For Each f In results.OrderBy(Function(x) x.Corners(0).Y).ThenBy(Function(x) x.Corners(0).X)
@@ -142,11 +143,11 @@ Namespace GdPicture9
             For i = 0 To px.Length - 1
                 If Luma(px(i)) < 128 Then dark(((i \ bmp.Width) \ cell) * cols + (i Mod bmp.Width) \ cell) = True
             Next
+            ' A cell is cleared once its cluster has taken it.
             Dim windows As New List(Of Rectangle)
-            Dim seen(dark.Length - 1) As Boolean
             For start = 0 To dark.Length - 1
-                If Not dark(start) OrElse seen(start) Then Continue For
-                seen(start) = True
+                If Not dark(start) Then Continue For
+                dark(start) = False
                 Dim pending As New Stack(Of Integer)({start})
                 Dim left = cols, top = rows, right = 0, bottom = 0
                 While pending.Count > 0
@@ -159,8 +160,8 @@ Namespace GdPicture9
                     bottom = Math.Max(bottom, cy + 1)
                     For ny = Math.Max(cy - 1, 0) To Math.Min(cy + 1, rows - 1)
                         For nx = Math.Max(cx - 1, 0) To Math.Min(cx + 1, cols - 1)
-                            If dark(ny * cols + nx) AndAlso Not seen(ny * cols + nx) Then
-                                seen(ny * cols + nx) = True
+                            If dark(ny * cols + nx) Then
+                                dark(ny * cols + nx) = False
                                 pending.Push(ny * cols + nx)
                             End If
                         Next
