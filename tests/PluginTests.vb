@@ -21,7 +21,7 @@ Public Class PluginTests
 
     Private Sub DigiIdentidadSettings(debug As Boolean)
         WriteSettings(Ajustes.SettingsPath, "DigiIdentidad", "RaizIdentidad", _root, "RutaCarpetasImagenesSinProcesar", _raw, "GuardarParaDebug", debug.ToString(),
-                      "RutaCarpetasExportadosCSV", _root)
+                      "RutaCarpetasExportadosCSV", _root, "RutaCarpetasDatos", _root)
     End Sub
 
     ''' <summary>A scanned document whose front and back images exist.</summary>
@@ -139,6 +139,17 @@ Public Class PluginTests
             settings.GuardarParaDebug = True
             debug.SavePOCO(Documento())
             Assert.Equal(3, Directory.GetFiles(Path.Combine(_raw, "Debug")).Length)
+            ' The store step; a document saved again from its stored images keeps them and an earlier copy.
+            Dim guardar As New Lorvivex.DigiIdentidad.Integracion.Empenios.GuardarEstandarEnlaceLorvivex(_root)
+            Dim doc = Documento()
+            Dim folder = guardar.GetPathDocumentoIdentidad(doc.NumeroDocumento)
+            Directory.CreateDirectory(folder)
+            File.Copy(doc.RutaImagenAnverso, Path.Combine(folder, "12345678Z1.jpg"))
+            doc.RutaImagenAnverso = Path.Combine(folder, "12345678Z1.jpg")
+            doc.RutaImagenReverso = Nothing
+            guardar.GuardarImagenesEstandar(doc)
+            Assert.True(File.Exists(doc.RutaImagenAnverso))
+            Assert.Single(Directory.GetFiles(folder, "12345678Z1.z.*.jpg"))
         Finally
             settings.NombreMDB = ""
             settings.GuardarParaDebug = False

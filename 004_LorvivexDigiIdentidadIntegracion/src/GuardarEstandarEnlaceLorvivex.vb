@@ -299,6 +299,8 @@ Public Class GuardarEstandarEnlaceLorvivex
             Dim newFileName As String = Path.Combine(dirName, oldFileName)
             My.Application.Log.WriteEntry(it.PathDestino + " -> " + newFileName)
             File.Move(it.PathDestino, newFileName)
+            ' An image already at its destination is copied back from the renamed file.
+            If it.PathOrigen = it.PathDestino Then it.PathOrigen = newFileName
         Next
         My.Application.Log.WriteEntry("Imágenes anteriores renombradas con éxito")
     End Sub
