@@ -18,7 +18,8 @@ Public Class SimpleLog
 
     ''' <summary>
     ''' Walks up until it finds a folder whose parent exists, then creates back down. For C:\A\B\C
-    ''' with only C:\A present, it creates B and then C.
+    ''' with only C:\A present, it creates B and then C. A missing root ends the walk there, and
+    ''' creating it throws.
     ''' </summary>
     Private Shared Sub CreateDirectoryBubble(ByVal strDirPath As String)
         If Directory.Exists(strDirPath) = False Then
@@ -28,7 +29,7 @@ Public Class SimpleLog
 
             Do
                 fatherAux = Path.GetDirectoryName(currentDir)
-                If Directory.Exists(fatherAux) = True Then
+                If fatherAux Is Nothing OrElse Directory.Exists(fatherAux) = True Then
                     Directory.CreateDirectory(currentDir)
 
                     If fathers.Count = 0 Then
