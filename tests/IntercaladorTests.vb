@@ -9,11 +9,11 @@ Public Class IntercaladorTests
         Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\Lorvivex\DigiIdentidad", "PATH", digi)
         Dim ini = Path.Combine(NewTempFolder(), "scan.ini")
         File.WriteAllText(ini, "[FILES]" & vbCrLf & "File1=C:\Scans\img001.jpg" & vbCrLf & "File2=D:\otro.jpg" & vbCrLf &
-                               "File3=\Scans\img003.jpg" & vbCrLf & "File6=C:\My Scans\img006.jpg" & vbCrLf)
+                               "File3=\Scans\img003.jpg" & vbCrLf & "File4=C:\Scans\a=b.jpg" & vbCrLf & "File6=C:\My Scans\img006.jpg" & vbCrLf)
 
         IntercaladorSV600Boton.Module1.Main({ini})
 
         Assert.False(File.Exists(ini))
-        Assert.Equal({"C:\Scans\img001.jpg", "\Scans\img003.jpg", "C:\My Scans\img006.jpg"}, File.ReadAllLines(Path.Combine(digi, "args.txt")))
+        Assert.Equal({"C:\Scans\img001.jpg", "\Scans\img003.jpg", "C:\Scans\a=b.jpg", "C:\My Scans\img006.jpg"}, File.ReadAllLines(Path.Combine(digi, "args.txt")))
     End Sub
 End Class

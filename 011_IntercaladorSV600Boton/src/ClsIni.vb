@@ -266,8 +266,8 @@ Public Class ClsIni
             ' Strip off extra Chr(0) at end and Trim the results
             sBuffer = sBuffer.Substring(0, nLen - 1).TrimEnd()
 
-            ' Split on vbNullChar (Chr(0)) and "="
-            sResult = sBuffer.Split(vbNullChar, "="c)
+            ' Split on vbNullChar (Chr(0)), then each entry at its first "=", so a value keeps its own "="
+            sResult = sBuffer.Split(vbNullChar).SelectMany(Function(x) x.Split({"="c}, 2)).ToArray()
         End If
         Return sResult
     End Function

@@ -7,8 +7,8 @@ Module Module1
     Sub Main(args As String())
         If args.Length = 1 Then
             Dim rutaArchivoIni As String = IO.Path.GetFullPath(IO.Path.Combine({args(0)}))
-            ' Case-sensitive test for ".ini" anywhere in the argument, not only at the end.
-            If args(0).Contains(".ini") Then
+            ' Test for ".ini", in any case, anywhere in the argument, not only at the end.
+            If args(0).ToLower().Contains(".ini") Then
                 Dim listaArchivos As List(Of String) = obtenerArchivosIntercalar(rutaArchivoIni)
                 Dim argumentos As String = formarLineaDeArgumentos(listaArchivos)
                 llamarAlExeDeEvriLio(argumentos)
@@ -67,6 +67,9 @@ Module Module1
         pInfo.StartInfo.RedirectStandardOutput = True
         pInfo.StartInfo.CreateNoWindow = True
         pInfo.Start()
+        ' Both pipes are drained, so the application never blocks writing to them.
+        pInfo.BeginOutputReadLine()
+        pInfo.BeginErrorReadLine()
         pInfo.WaitForExit()
     End Sub
 
