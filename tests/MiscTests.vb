@@ -75,6 +75,12 @@ Public Class MiscTests
     End Sub
 
     <Fact>
+    Public Sub GenericInterfaceIsFoundByAnyOfItsForms()
+        Assert.True(GenericUtils.InterfaceImplementsInterface(Of List(Of Integer), IEnumerable(Of Object))())
+        Assert.False(GenericUtils.InterfaceImplementsInterface(Of String, IList(Of Char))())
+    End Sub
+
+    <Fact>
     Public Sub DeprecatedDiskKeyReadsTheFixedDrive()
         Dim unidad = "", tamano = "", serie = ""
         Assert.True(New DeprecatedIDUniqueCalculator().LeerDatosDisco(unidad, tamano, serie))

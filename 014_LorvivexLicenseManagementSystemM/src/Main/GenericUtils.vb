@@ -30,11 +30,11 @@ Namespace Main
         ''' Generic method that determines if a type implements a generic interface.
         ''' </summary>
         ''' <typeparam name="T">Type that implement the interface.</typeparam>
-        ''' <typeparam name="Y">The generic interface definition implemented by the type.</typeparam>
+        ''' <typeparam name="Y">Any constructed form of the generic interface, e.g. IEnumerable(Of Object).</typeparam>
         ''' <remarks></remarks>
         Public Function InterfaceImplementsInterface(Of T, Y)() As Boolean
             Dim interfaces As Type() = GetType(T).GetInterfaces()
-            Return interfaces.Any(Function(interfaceType As Type) interfaceType.IsGenericType AndAlso interfaceType.GetGenericTypeDefinition() = GetType(Y))
+            Return interfaces.Any(Function(interfaceType As Type) interfaceType.IsGenericType AndAlso GetType(Y).IsGenericType AndAlso interfaceType.GetGenericTypeDefinition() = GetType(Y).GetGenericTypeDefinition())
         End Function
 
     End Module

@@ -331,6 +331,8 @@ Namespace Main
                 ipconfigProcess.WaitForExit() 'Proceso detenido hasta que devuelva datos
             Catch
                 Return "Error al procesar"
+            Finally
+                ipconfigProcess.Dispose()
             End Try
 
             Return salida
@@ -430,7 +432,9 @@ Namespace Main
 
                 'Obtiene la instrucción de ejecución del navegador predeterminado en el sistema
                 Dim browserKey As String = "SOFTWARE\Classes\http\shell\open\command"
-                browsercommand = CStr(Registry.LocalMachine.OpenSubKey(browserKey, False).GetValue(""))
+                Using key = Registry.LocalMachine.OpenSubKey(browserKey, False)
+                    browsercommand = CStr(key.GetValue(""))
+                End Using
 
             Catch
                 browsercommand = Unknown
@@ -440,7 +444,9 @@ Namespace Main
 
                 'Obtiene la versión del navegador Internet Explorer 
                 Dim explorerKey As String = "SOFTWARE\Microsoft\Internet Explorer"
-                browserVersion = Registry.LocalMachine.OpenSubKey(explorerKey, False).GetValue("Version").ToString()
+                Using key = Registry.LocalMachine.OpenSubKey(explorerKey, False)
+                    browserVersion = key.GetValue("Version").ToString()
+                End Using
 
             Catch ex As Exception
                 browserVersion = Unknown
