@@ -70,6 +70,8 @@ Public Class InstallerTests
                          "HKEY_LOCAL_MACHINE\SOFTWARE\PFU\ScanSnap Extension\LorvivexInstaladorDePerfiles")
             Assert.Equal(ini, Registry.GetValue(key, "Config", Nothing))
             Assert.Equal(digi, Registry.GetValue(key, "Path", Nothing))
+            Call New RegistroDePerfil().EjecutarRegistro("IntercaladorSV600Boton.exe", ini, digi, "D")
+            Assert.Null(Registry.GetValue(key, "Config", Nothing))
         End Using
     End Sub
 

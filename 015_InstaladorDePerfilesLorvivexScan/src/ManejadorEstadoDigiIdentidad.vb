@@ -86,7 +86,9 @@ Class ManejadorEstadoDigiIdentidad
 
             ' A missing registry key makes OpenSubKey return Nothing, so the GetValue call throws
             ' and the function returns Nothing.
-            DirectorioDigiIdentidad = Registry.LocalMachine.OpenSubKey("Software\Lorvivex\DigiIdentidad").GetValue("PATH")
+            Using key = Registry.LocalMachine.OpenSubKey("Software\Lorvivex\DigiIdentidad")
+                DirectorioDigiIdentidad = key.GetValue("PATH")
+            End Using
 
             If IO.Directory.Exists(DirectorioDigiIdentidad) Then
                 ' The SV600 uses a different executable in the same install folder; every other
@@ -111,7 +113,9 @@ Class ManejadorEstadoDigiIdentidad
 
             Dim DirectorioDigiIdentidad
 
-            DirectorioDigiIdentidad = Registry.LocalMachine.OpenSubKey("Software\Lorvivex\DigiIdentidad").GetValue("PATH")
+            Using key = Registry.LocalMachine.OpenSubKey("Software\Lorvivex\DigiIdentidad")
+                DirectorioDigiIdentidad = key.GetValue("PATH")
+            End Using
 
             ' A PATH value pointing to a folder that no longer exists gives Nothing.
             If IO.Directory.Exists(DirectorioDigiIdentidad) Then

@@ -36,7 +36,8 @@ Class RegistroDePerfil
 
             Case "D"
 
-                DesRegister(appdata)
+                ' The key Register writes, whatever the application's name.
+                DesRegister("LorvivexInstaladorDePerfiles")
 
         End Select
 
@@ -68,8 +69,11 @@ Class RegistroDePerfil
             regkey = Registry.LocalMachine.OpenSubKey(_regeditRootDesX32, True)
         End If
         ' DeleteSubKey throws if the subkey does not exist or still has subkeys.
-        regkey.DeleteSubKey(KeyName)
-        regkey.Close()
+        Try
+            regkey.DeleteSubKey(KeyName)
+        Finally
+            regkey.Close()
+        End Try
 
     End Sub
 

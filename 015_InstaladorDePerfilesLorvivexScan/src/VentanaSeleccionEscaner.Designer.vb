@@ -40,6 +40,7 @@ Partial Class VentanaSeleccionEscaner
         '
         'ComboBox1
         '
+        Me.ComboBox1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.ComboBox1.FormattingEnabled = True
         Me.ComboBox1.Location = New System.Drawing.Point(16, 12)
         Me.ComboBox1.Name = "ComboBox1"

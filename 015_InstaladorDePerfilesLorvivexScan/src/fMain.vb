@@ -127,7 +127,11 @@ Friend Class fMain
     ''' <param name="rutaDelPerfil">Directorio donde estará el perfil</param>
     Public Sub CrearYCopiarDirectorioPerfil(rutaDelPerfil As String)
         Directory.CreateDirectory(rutaDelPerfil)
-        FileCopier(perfilAinstalar.Nombre, rutaDelPerfil)
+        ' Without its configuration file the profile is not registered.
+        If Not FileCopier(perfilAinstalar.Nombre, rutaDelPerfil) Then
+            MsgBox("No se pudo crear el archivo de configuración del perfil " & perfilAinstalar.Nombre & ".")
+            borrarySalir()
+        End If
     End Sub
 
     ''' <summary>
@@ -143,15 +147,16 @@ Friend Class fMain
             ' The resource name is the namespace, then the profile name, then ".ini". For example,
             ' "SV600" gives "InstaladorDePerfilesLorvivexScanSnap.SV600.ini". Each selectable
             ' scanner name needs a matching embedded file.
-            Dim imageStream As Stream = assembly.GetManifestResourceStream("InstaladorDePerfilesLorvivexScanSnap" & "." & nameProfile & ".ini") 'Nombre del archivo incrustado
+            Using imageStream As Stream = assembly.GetManifestResourceStream("InstaladorDePerfilesLorvivexScanSnap" & "." & nameProfile & ".ini") 'Nombre del archivo incrustado
 
-            ' OpenOrCreate opens an existing file without truncating it, and the copy writes from
-            ' the start.
-            Dim file As New FileStream(Path.Combine(Destination, nameProfile & ".ini"), FileMode.OpenOrCreate)
-            file.Flush()
+                ' Create replaces an existing file's content.
+                Using file As New FileStream(Path.Combine(Destination, nameProfile & ".ini"), FileMode.Create)
+                    file.Flush()
 
-            imageStream.CopyTo(file)
-            file.Close()
+                    imageStream.CopyTo(file)
+                    file.Close()
+                End Using
+            End Using
 
             Return True
         Catch ex As Exception
