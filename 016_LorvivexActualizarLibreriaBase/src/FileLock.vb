@@ -29,6 +29,8 @@ Public Class FileLock
             _fileStream.Lock(0, 100)
             _lockAdquired = True
         Catch ex As Exception
+            ' Another holder has the lock: the stream opened for it is closed.
+            _fileStream.Close()
 
         End Try
     End Sub

@@ -44,6 +44,7 @@ Public Class MdbConnection
         ' exception, from Open or from the test query, is swallowed and the next pair is tried.
         For Each provider In listaProviders
             For Each datosLogin In listaDatosLogin
+                Dim conn As OleDbConnection = Nothing
                 Try
                     ' The workgroup file ArchivoMdw supplies the user accounts, so User Id and
                     ' Password are checked against it and not against the mdb.
@@ -54,7 +55,7 @@ Public Class MdbConnection
                         ";Password=" & datosLogin.Value &
                         ";Jet OLEDB:System Database=" & _confUtl.ArchivoMdw & ";" &
                         "Persist Security Info=False"
-                    Dim conn As New OleDbConnection
+                    conn = New OleDbConnection
                     conn.ConnectionString = connStr
                     ' Open can succeed for a user who still lacks read permission on the tables,
                     ' so the test query below is what proves access.
@@ -77,6 +78,8 @@ Public Class MdbConnection
                     ' The caller owns the returned open connection and must dispose it.
                     Return conn
                 Catch ex As Exception
+                    ' A connection that opened but failed the test is closed before the next try.
+                    If conn IsNot Nothing Then conn.Dispose()
                 End Try
                 'Si téngo que obtener datos podría intentar
                 'con un Provider distinto o con un password
@@ -136,10 +139,10 @@ Public Class MdbConnection
                 SimpleLog.Log(kvp.Key & " " & kvp.Value)
             Next
 
-            ' Jet SQL reads #...# date literals month first, whatever the Windows locale. Day 5 of
-            ' month 3 becomes #03/05/…#. The time part is dropped, so activity counts from the
-            ' start of that day.
-            Dim formattedDateStr = Format(fechaReferencia, "MM/dd/yyyy")
+            ' Jet SQL reads #...# date literals month first, with slashes, whatever the Windows
+            ' locale. Day 5 of month 3 becomes #03/05/…#. The time part is dropped, so activity
+            ' counts from the start of that day.
+            Dim formattedDateStr = fechaReferencia.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture)
             formattedDateStr = "#" & formattedDateStr & "#"
 
             'Por cada notario buscamos si le ha 

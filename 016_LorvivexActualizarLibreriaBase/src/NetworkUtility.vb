@@ -22,13 +22,16 @@ Public Class NetworkUtility
         _dicLetraToUNC = New Dictionary(Of String, String)
         ' HKCU\Network has one subkey per persistent mapped drive letter, each with a RemotePath
         ' value. Drives mapped without persistence do not appear here, so they are not translated.
-        Dim keyNetwork = Registry.CurrentUser.OpenSubKey("Network")
-        If keyNetwork IsNot Nothing Then
-            For Each letter In keyNetwork.GetSubKeyNames()
-                Dim RemotePath = CStr(keyNetwork.OpenSubKey(letter).GetValue("RemotePath"))
-                _dicLetraToUNC.Add(letter.ToLower, RemotePath)
-            Next
-        End If
+        Using keyNetwork = Registry.CurrentUser.OpenSubKey("Network")
+            If keyNetwork IsNot Nothing Then
+                For Each letter In keyNetwork.GetSubKeyNames()
+                    Using keyLetter = keyNetwork.OpenSubKey(letter)
+                        Dim RemotePath = CStr(keyLetter.GetValue("RemotePath"))
+                        _dicLetraToUNC.Add(letter.ToLower, RemotePath)
+                    End Using
+                Next
+            End If
+        End Using
     End Sub
 
     ''' <summary>
@@ -296,7 +299,7 @@ Public Class NetworkUtility
         pi.UseShellExecute = True
         pi.ErrorDialog = False
         SimpleLog.Log("Lanzando proceso explorer.exe con " & unidadAPI.lpLocalName)
-        System.Diagnostics.Process.Start(pi)
+        System.Diagnostics.Process.Start(pi)?.Dispose()
         'Esperamos un momento a que la unidad esté disponible
         ret = Me.WaitDriveAvailable(unidadAPI, 30000)
         'La duda es si el proceso que hemos lanzado el día de hoy
@@ -306,12 +309,16 @@ Public Class NetworkUtility
         'Nos quedamos con las ventanas que contengan el string
         For Each explorerWindow In listaProcessExplorer
             SimpleLog.Log("Finalizando proceso " & explorerWindow.Id & " '" & explorerWindow.MainWindowTitle & "'")
-            ' Every explorer process whose main window title contains the text is closed and then
-            ' killed, not just the one started here.
+            ' Every explorer process whose main window title contains the text has that window
+            ' closed, not just the one started here. It is killed only while the window stays open:
+            ' a process whose window closed may have ended, or be the shell holding the desktop.
             explorerWindow.WaitForInputIdle()
             explorerWindow.CloseMainWindow()
-            explorerWindow.WaitForInputIdle()
-            explorerWindow.Kill()
+            If Not explorerWindow.WaitForExit(5000) Then
+                explorerWindow.Refresh()
+                If explorerWindow.MainWindowTitle.ToLower.Contains(searchStr.ToLower) Then explorerWindow.Kill()
+            End If
+            explorerWindow.Dispose()
         Next
 
         Return ret
@@ -370,6 +377,8 @@ Public Class NetworkUtility
                 ' Processes without a main window have an empty title and never match.
                 If p.MainWindowTitle.ToLower.Contains(searchText.ToLower) Then
                     retorno.Add(p)
+                Else
+                    p.Dispose()
                 End If
             Next
             If retorno.Count > 0 Then
