@@ -71,7 +71,7 @@ Friend Class BuscadorLineasBase
             LineaBaseBaja += 1
             LineaBaseAlta -= 1
             If LineaBaseAlta < 1 Then LineaBaseAlta = 1
-            If LineaBaseBaja > alto Then LineaBaseBaja = alto - 1
+            If LineaBaseBaja >= alto Then LineaBaseBaja = alto - 1
         End While
 
         ' si no es nothing dibujamos rectangulos 

@@ -168,7 +168,11 @@ Public Class LectorCMC7
         If IsNothing(bmp) Then Throw New ArgumentException("Imagen erronea")
 
         Dim PunteroAImagen = _PicImaging.CreateGdPictureImageFromBitmap(bmp)
-        Return ObtenerCMC7(PunteroAImagen)
+        Try
+            Return ObtenerCMC7(PunteroAImagen)
+        Finally
+            _PicImaging.ReleaseGdPictureImage(PunteroAImagen)
+        End Try
 
     End Function
 
@@ -256,7 +260,11 @@ Public Class LectorCMC7
         If IsNothing(bmp) Then Throw New ArgumentException("Imagen erronea")
 
         Dim PunteroAImagen = _PicImaging.CreateGdPictureImageFromBitmap(bmp)
-        Return ObtenerCMC7DeImagenParcial(PunteroAImagen)
+        Try
+            Return ObtenerCMC7DeImagenParcial(PunteroAImagen)
+        Finally
+            _PicImaging.ReleaseGdPictureImage(PunteroAImagen)
+        End Try
 
     End Function
 
@@ -284,8 +292,9 @@ Public Class LectorCMC7
             res.ErrorMessage = Path & " file do not exists"
             Return res
         End If
-        Dim bmp As New Bitmap(Path)
-        Return ObtenerCMC7(bmp)
+        Using bmp As New Bitmap(Path)
+            Return ObtenerCMC7(bmp)
+        End Using
     End Function
 
     Public Function ReadCMC7FromPartialImage(Path As String) As ICMC7Read Implements ICMC7Reader.ReadCMC7FromPartialImage
@@ -295,7 +304,8 @@ Public Class LectorCMC7
             res.ErrorMessage = Path & " file do not exists"
             Return res
         End If
-        Dim bmp As New Bitmap(Path)
-        Return ObtenerCMC7DeImagenParcial(bmp)
+        Using bmp As New Bitmap(Path)
+            Return ObtenerCMC7DeImagenParcial(bmp)
+        End Using
     End Function
 End Class

@@ -13,10 +13,11 @@ Friend Class Serializer
 
 #Region "Binary"
     Public Sub BinarySerialize(fileName As String, obj As Object)
-        Dim fs As New FileStream(fileName, FileMode.Create)
-        Dim bf As New BinaryFormatter()
-        bf.Serialize(fs, obj)
-        fs.Close()
+        Using fs As New FileStream(fileName, FileMode.Create)
+            Dim bf As New BinaryFormatter()
+            bf.Serialize(fs, obj)
+            fs.Close()
+        End Using
     End Sub
     Public Function BinarySerializeToStream(obj As Object) As MemoryStream
         Dim ms As New MemoryStream
@@ -28,11 +29,12 @@ Friend Class Serializer
         Return BinarySerializeToStream(obj).ToArray()
     End Function
     Public Function BinaryDeserialize(Of T)(fileName As String) As T
-        Dim fs As New FileStream(fileName, FileMode.Open, FileAccess.Read)
-        Dim bf As New BinaryFormatter()
-        Dim retVal As T = DirectCast(bf.Deserialize(fs), T)
-        fs.Close()
-        Return retVal
+        Using fs As New FileStream(fileName, FileMode.Open, FileAccess.Read)
+            Dim bf As New BinaryFormatter()
+            Dim retVal As T = DirectCast(bf.Deserialize(fs), T)
+            fs.Close()
+            Return retVal
+        End Using
     End Function
     Public Function BinaryDeserializeFromByteArray(Of T)(data As Byte()) As T
         Dim bf As New BinaryFormatter()
