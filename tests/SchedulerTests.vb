@@ -11,6 +11,7 @@ Public Class SchedulerTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        EndWatches()
         File.Delete(QuameTraConfig.DefaultPath)
         File.Delete(UpdatesInfo.DefaultPath)
     End Sub
@@ -131,6 +132,22 @@ Public Class SchedulerTests
         Dim task As New NET4Task()
         task.DoWork(False)
         Assert.False(task.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub StoppedWhileAFailedRunIsShownStaysStopped()
+        Call New QuameTraConfig With {.UpdatesUrl = New Uri(Path.Combine(NewTempFolder(), "no.xml")).AbsoluteUri}.Save()
+        File.Delete(UpdatesInfo.DefaultPath)
+        Using form As New Planificador()
+            Dim shown = WhenShown(Of Form)(Sub(f)
+                                               form.PararToolStripMenuItem.PerformClick()
+                                               f.Close()
+                                           End Sub, Function(f) Not TypeOf f Is Planificador)
+            Pump(Function() shown.IsCompleted AndAlso Not Application.OpenForms.OfType(Of Form)().Any(Function(f) Not TypeOf f Is Planificador))
+            Assert.True(shown.Wait(0))
+            Assert.False(form.Timer1.Enabled)
+            Assert.True(form.IniciarToolStripMenuItem.Enabled)
+        End Using
     End Sub
 
     <Fact>

@@ -203,8 +203,9 @@ Public Class Planificador
             SimpleLog.Log(ex.Message)
             SimpleLog.Log(ex.ToString)
         Finally
-            ' Re-enabled in Finally so a failing task does not stop later runs.
-            Timer1.Enabled = True
+            ' Re-enabled in Finally so a failing task does not stop later runs, unless Parar was
+            ' chosen meanwhile: its menu item, set by ActualizarIU, is then disabled.
+            Timer1.Enabled = PararToolStripMenuItem.Enabled
         End Try
     End Sub
     Public Sub ActualizarIU()
