@@ -91,6 +91,7 @@ Public Class DbServices
                 Dim strError As String = String.Empty
                 If Not DoReadWriteTest(_dbNotarioConnection, strError) Then
                     SimpleLog.Log("DoReadTest falló: " + strError)
+                    close()
                 Else
                     ' Leaving here keeps this connection; if the loop ends without reaching this
                     ' line, the constructor throws below.
@@ -106,6 +107,7 @@ Public Class DbServices
                 SimpleLog.Log(ocsbLog.ConnectionString)
                 My.Application.Log.WriteException(oEx)
                 My.Application.Log.DefaultFileLogWriter.Flush()
+                close()
             End Try
         Next
 
@@ -160,10 +162,11 @@ Public Class DbServices
             Dim strSelect As String = "Select TOP 1 * From [" + strTabla + "]"
             Dim cmdtest As New OleDbCommand(strSelect, dbNotarioConnection)
             Try
-                Dim drTabla As OleDbDataReader = cmdtest.ExecuteReader(CommandBehavior.SingleRow)
-                If drTabla.HasRows Then
-                    drTabla.Read()
-                End If
+                Using drTabla As OleDbDataReader = cmdtest.ExecuteReader(CommandBehavior.SingleRow)
+                    If drTabla.HasRows Then
+                        drTabla.Read()
+                    End If
+                End Using
             Catch ex As Exception
                 strMensajeError = "Error leyendo datos de " + strTabla + ": " + ex.Message
                 SimpleLog.Log(ex.Message)
@@ -186,6 +189,7 @@ Public Class DbServices
             ' Leer el cliente No Asignado
             '
             clienteNA = GetClientePorDNI("-")
+            If clienteNA Is Nothing Then Throw New Exception("No existe el cliente '-'")
         Catch ex As Exception
             strMensajeError = "Error leyendo el cliente No Asignado '-'"
             SimpleLog.Log(ex.Message)
@@ -291,12 +295,13 @@ Public Class DbServices
         cmd.Parameters.AddWithValue("@dni", strDNI)
         ' With SingleRow, if several clients share a DNI, only the first returned row is used. No
         ' match returns Nothing.
-        Dim drResult As OleDbDataReader = cmd.ExecuteReader(CommandBehavior.SingleRow)
-        If Not drResult.HasRows Then
-            Return Nothing
-        End If
-        drResult.Read()
-        Return GetClienteFromReader(drResult)
+        Using drResult As OleDbDataReader = cmd.ExecuteReader(CommandBehavior.SingleRow)
+            If Not drResult.HasRows Then
+                Return Nothing
+            End If
+            drResult.Read()
+            Return GetClienteFromReader(drResult)
+        End Using
     End Function
 
     Private Function GetClientesSelectColumns() As String

@@ -20,6 +20,7 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
         Catch ex As Exception
             SimpleLog.Log("Excepción instanciando ILorvivexConfig_3_0_1.IEnlaceLorvivex")
             SimpleLog.Log(ex.ToString)
+            Throw New System.Configuration.ConfigurationErrorsException("Excepción instanciando ILorvivexConfig_3_0_1.IEnlaceLorvivex", ex)
         End Try
 
         ' The setting is checked before the folder's existence, so the log tells an unset folder

@@ -5,8 +5,8 @@ Public Module basConf
     ''' </summary>
     Private _mConfEN As Identidad
     ''' <summary>
-    ''' Identidad is created on first use. If its constructor throws, Nothing is returned and the
-    ''' next access tries again.
+    ''' Identidad is created on first use. If its constructor throws, the error reaches the caller
+    ''' and the next access tries again.
     ''' </summary>
     Public ReadOnly Property ConfEN() As Identidad
         Get
@@ -15,7 +15,7 @@ Public Module basConf
                     _mConfEN = New Identidad
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
             Return _mConfEN
         End Get

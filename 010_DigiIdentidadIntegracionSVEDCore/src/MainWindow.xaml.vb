@@ -232,10 +232,10 @@ Public Class MainWindow
 
             ' Dispatcher.Invoke runs this on the UI thread and waits for it, and ShowDialog is
             ' modal. The list below is therefore updated only after the user closes the review
-            ' window.
+            ' window. A window already shown only views the operation.
             Me.Dispatcher.Invoke(Sub()
                                      _foxWindow.ViewOperation(e.Operation)
-                                     _foxWindow.ShowDialog()
+                                     If Not _foxWindow.IsVisible Then _foxWindow.ShowDialog()
                                  End Sub)
 
 
@@ -309,6 +309,7 @@ Public Class MainWindow
 
             If String.IsNullOrEmpty(RutaDestino) Then
                 MessageBox.Show("Ruta Informe destino Informe no encontrada " & vbCr & RutaDestino, "No se ha encontrado el destino del informe.", MessageBoxButton.OK, MessageBoxImage.Information)
+                Exit Sub
             End If
 
             ' Any existing PDF is deleted first so the download writes a fresh file. If the delete

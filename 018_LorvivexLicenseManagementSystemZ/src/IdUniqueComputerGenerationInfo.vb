@@ -15,8 +15,8 @@ Public Class IdUniqueComputerGenerationInfo
         ' A CreationDate of Nothing prints as empty text after "Creada ".
         Dim retVal As String = "ID: " & Me.IdUniqueComputer & vbCrLf & "Creada " & Me.CreationDate.ToString() & vbCrLf & "Parámetros " & vbCrLf
 
-        ' CreationParameters must be set first; a Nothing dictionary throws here.
-        For Each parameter In Me.CreationParameters
+        ' A Nothing CreationParameters lists no parameters.
+        For Each parameter In If(Me.CreationParameters, New Dictionary(Of String, String))
             retVal &= vbTab & parameter.Key & ": " & parameter.Value & vbCrLf
         Next
 

@@ -20,8 +20,9 @@ Public Class frmDistributor
 
     Private Sub CmdHelp_Click(sender As Object, e As EventArgs) Handles CmdHelp.Click
         Dim lURL As String = AgentConfig.Instance.InternetApplicationPath & "GeneralHelp"
-        Dim oFrmHelp As New ShowIDUnique(lURL)
-        oFrmHelp.ShowDialog()
+        Using oFrmHelp As New ShowIDUnique(lURL)
+            oFrmHelp.ShowDialog()
+        End Using
     End Sub
 
 End Class
