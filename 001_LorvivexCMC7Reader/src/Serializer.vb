@@ -16,7 +16,6 @@ Friend Class Serializer
         Using fs As New FileStream(fileName, FileMode.Create)
             Dim bf As New BinaryFormatter()
             bf.Serialize(fs, obj)
-            fs.Close()
         End Using
     End Sub
     Public Function BinarySerializeToStream(obj As Object) As MemoryStream
@@ -32,7 +31,6 @@ Friend Class Serializer
         Using fs As New FileStream(fileName, FileMode.Open, FileAccess.Read)
             Dim bf As New BinaryFormatter()
             Dim retVal As T = DirectCast(bf.Deserialize(fs), T)
-            fs.Close()
             Return retVal
         End Using
     End Function

@@ -14,6 +14,9 @@ Class RegistroDePerfil
     Const _regeditRootDes As String = "SOFTWARE\Wow6432Node\PFU\ScanSnap Extension\"
     Const _regeditRootDesX32 As String = "SOFTWARE\PFU\ScanSnap Extension\"
 
+    ' The subkey Register writes and DesRegister deletes, whatever the application's name.
+    Const _nombreClave As String = "LorvivexInstaladorDePerfiles"
+
 #End Region
 
 #Region "Ejecucion del Registro"
@@ -36,8 +39,7 @@ Class RegistroDePerfil
 
             Case "D"
 
-                ' The key Register writes, whatever the application's name.
-                DesRegister("LorvivexInstaladorDePerfiles")
+                DesRegister(_nombreClave)
 
         End Select
 
@@ -50,7 +52,7 @@ Class RegistroDePerfil
 
     Private Sub Register(ByVal appname As String, ByVal iniPath As String, ByVal pathappname As String)
 
-        Dim _regeditRes = _regeditRootRes & "LorvivexInstaladorDePerfiles"
+        Dim _regeditRes = _regeditRootRes & _nombreClave
 
         ' The default value holds the full path built from pathappname and appname, for example
         ' folder "C:\P" and name "a.exe" give "C:\P\a.exe".

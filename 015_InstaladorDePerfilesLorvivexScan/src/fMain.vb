@@ -154,7 +154,6 @@ Friend Class fMain
                     file.Flush()
 
                     imageStream.CopyTo(file)
-                    file.Close()
                 End Using
             End Using
 
