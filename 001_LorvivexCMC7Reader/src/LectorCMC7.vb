@@ -71,7 +71,7 @@ Public Class LectorCMC7
     ''' <exception cref="System.Exception">Throws any exception if CaracterCMC7 do not represents
     ''' a valid CMC7 special character</exception>
     Public Sub ConfigureSpecialCharacter(ByVal CaracterCMC7 As Interfaces.EnumCMC7, ByVal CadenaAMostrar As String) Implements ICMC7Reader.ConfigureSpecialCharacter
-        If CaracterCMC7 < 10 Then Throw New System.Exception("Solo se pueden establecer cadenas personalizadas para los caracteres especiales.")
+        If CaracterCMC7 < Interfaces.EnumCMC7.S3 Then Throw New System.Exception("Solo se pueden establecer cadenas personalizadas para los caracteres especiales.")
 
         If Not ConfigMostrarCaracteres.ConfiguracionMostrarCaracteres.ContainsKey(CaracterCMC7) Then
             ConfigMostrarCaracteres.ConfiguracionMostrarCaracteres.Add(CaracterCMC7, CadenaAMostrar)

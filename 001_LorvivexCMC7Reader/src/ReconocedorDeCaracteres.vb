@@ -19,7 +19,7 @@ Friend Class ReconocedorDeCaracteres
 
     End Sub
     Public Sub EstablecerCadenaCMC7(ByVal CaracterCMC7 As EnumCMC7, ByVal CadenaAMostrar As String)
-        If CaracterCMC7 < 10 Then
+        If CaracterCMC7 < EnumCMC7.S3 Then
             Throw New Exception("Solo se pueden establecer cadenas personalizadas para los caracteres especiales.")
         End If
         ConfigMostrarCaracteres.ConfiguracionMostrarCaracteres(CaracterCMC7) = CadenaAMostrar
@@ -29,9 +29,7 @@ Friend Class ReconocedorDeCaracteres
         _PicImaging.FxStretchContrast(_PunteroAImagen)
 
         'Comparamos los patrones
-        Dim ListaCaracteresReconocidos As List(Of ICMC7Character) = PasadaPearson(GuardarPatronesPearson)
-
-        Return ListaCaracteresReconocidos
+        Return PasadaPearson(GuardarPatronesPearson)
     End Function
 
     Private Function PasadaPearson(Optional ByVal guardarPatrones As Boolean = False) As List(Of ICMC7Character)
@@ -85,18 +83,18 @@ Friend Class ReconocedorDeCaracteres
         Try
             Dim delimitacion As DelimitacionDeCaracter = _ListaDelimitaciones(Index)
             If IsNothing(delimitacion) Or ptrImage = 0 Then
-                result.Character = CType(-1, EnumCMC7)
+                result.Character = EnumCMC7.NoDetectado
                 Exit Sub
             End If
 
-            _PicImaging.Resize(ptrImage, 33, 39, InterpolationMode.HighQualityBicubic)
+            _PicImaging.Resize(ptrImage, InfoCaracter.MaxAnchoCaracter, InfoCaracter.MaxAltoCaracter, InterpolationMode.HighQualityBicubic)
             Dim patternpearson As PatronPearsonBooleano = extractor.CalcularPatron(_PicImaging.GetBitmapFromGdPictureImage(ptrImage))
             Dim Match As ResultadoComparadorPatronesPearson = comparador.CompararPatronPearson(patternpearson)
             result.Character = Match.CaracterMatch
             result.Confidence = Match.Score
             result.Delimitation = delimitacion
             If Match.Score < 0.3 Then
-                result.Character = CType(-1, EnumCMC7)
+                result.Character = EnumCMC7.NoDetectado
                 result.Confidence = 0
             End If
         Catch
@@ -121,7 +119,7 @@ Friend Class ReconocedorDeCaracteres
 
         For Each pDelimitacion As DelimitacionDeCaracter In delimitacion
             ptTmp = _PicImaging.CreateClonedGdPictureImageArea(pt, pDelimitacion.Left, pDelimitacion.Top, pDelimitacion.Width, pDelimitacion.Height)
-            _PicImaging.Resize(ptTmp, 33, 39, InterpolationMode.HighQualityBicubic)
+            _PicImaging.Resize(ptTmp, InfoCaracter.MaxAnchoCaracter, InfoCaracter.MaxAltoCaracter, InterpolationMode.HighQualityBicubic)
             newBmp = _PicImaging.GetBitmapFromGdPictureImage(ptTmp)
 
             'Generación del nombre de la imagen.

@@ -35,9 +35,7 @@ Friend Class RecortadorZonaCMC7
     'Esto hay que calibrarlo por si hay que cambiar el escaner in situ...
     Private Function cumpleProporciones(anchoTotal As Integer, altoTotal As Integer) As Boolean
         Dim delta = 0.4D
-        Dim ratio As Boolean
-        ratio = Abs(anchoTotal / altoTotal - 11.6) < delta
-        Return ratio
+        Return Abs(anchoTotal / altoTotal - 11.6) < delta
     End Function
 
 End Class

@@ -23,10 +23,9 @@ Friend Class RedimensionadorA300
 
         Dim factor As Double = 300 / horizRes
         Dim factorV As Double = 300 / vertRes
-        Dim status As GdPictureStatus
 
-        status = _PicImaging.Scale(_PunteroAImagen, factor * 100, InterpolationMode.High)
+        _PicImaging.Scale(_PunteroAImagen, factor * 100, InterpolationMode.High)
         If _PicImaging.GetWidth(_PunteroAImagen) > 2060 Then Return
-        status = _PicImaging.Resize(_PunteroAImagen, 2060, 2060 * alto / ancho, InterpolationMode.High)
+        _PicImaging.Resize(_PunteroAImagen, 2060, 2060 * alto / ancho, InterpolationMode.High)
     End Sub
 End Class

@@ -5,7 +5,7 @@ Imports System.IO
 <Serializable()> Friend Class RepositorioPatronesPearson
     Private Vector As PatronPearson(Of Boolean)()()
 
-    Friend ReadOnly Property Legth As Integer
+    Friend ReadOnly Property Length As Integer
         Get
             Return Vector.Length
         End Get
@@ -58,21 +58,17 @@ Imports System.IO
     Public Sub CargarDesdeArchivo(Path As String)
         Try
             Dim s As New Serializer
-            Dim RepositioTerminado As Object
-            RepositioTerminado = s.BinaryDeserialize(Of Object)(Path)
-
-            Dim RepositexTerminado As RepositorioPatronesPearson = RepositioTerminado
-            Vector = RepositexTerminado.GetVector
+            Dim repositorioTerminado As RepositorioPatronesPearson = s.BinaryDeserialize(Of Object)(Path)
+            Vector = repositorioTerminado.GetVector
 
 
         Catch ex As Exception
             Try
                 Using fs = New FileStream(Path, FileMode.Open, FileAccess.Read)
-                    Dim obj = New BinaryFormatter
-                    obj.Binder = New Binder
-                    Dim vec = obj.Deserialize(fs)
-                    Dim rep As RepositorioPatronesPearson = vec
-                    Vector = rep.GetVector
+                    Dim formatter = New BinaryFormatter
+                    formatter.Binder = New Binder
+                    Dim repositorio As RepositorioPatronesPearson = formatter.Deserialize(fs)
+                    Vector = repositorio.GetVector
                 End Using
             Catch except As Exception
                 Throw New Exception("Ocurrió un problema al Deserializar", except)

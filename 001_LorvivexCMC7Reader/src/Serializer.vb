@@ -30,14 +30,12 @@ Friend Class Serializer
     Public Function BinaryDeserialize(Of T)(fileName As String) As T
         Using fs As New FileStream(fileName, FileMode.Open, FileAccess.Read)
             Dim bf As New BinaryFormatter()
-            Dim retVal As T = DirectCast(bf.Deserialize(fs), T)
-            Return retVal
+            Return DirectCast(bf.Deserialize(fs), T)
         End Using
     End Function
     Public Function BinaryDeserializeFromByteArray(Of T)(data As Byte()) As T
         Dim bf As New BinaryFormatter()
-        Dim retVal As T = DirectCast(bf.Deserialize(New MemoryStream(data)), T)
-        Return retVal
+        Return DirectCast(bf.Deserialize(New MemoryStream(data)), T)
     End Function
     Public Function BinaryDeserializeFromStream(Of T)(fs As Stream) As T
         Dim bf As New BinaryFormatter()
