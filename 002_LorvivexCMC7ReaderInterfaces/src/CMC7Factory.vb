@@ -58,9 +58,7 @@ Public Class CMC7Factory
     ''' </summary>
     Private Function TryCreateCom() As ICMC7Reader
         Try
-            Dim ret As Object
-            ret = CreateObject("Lorvivex.CMC7Reader.Interfaces.CMC7Reader")
-            Return DirectCast(ret, ICMC7Reader)
+            Return DirectCast(CreateObject("Lorvivex.CMC7Reader.Interfaces.CMC7Reader"), ICMC7Reader)
         Catch ex As Exception
             Return Nothing
         End Try
