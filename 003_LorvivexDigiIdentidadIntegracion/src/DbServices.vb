@@ -306,7 +306,6 @@ Public Class DbServices
 
     Private Function GetClientesSelectColumns() As String
         Dim sbSelectColumns As New StringBuilder
-        Dim retVal As String = String.Empty
 
         For Each pi As PocoPropertyInfo In _clientesInfo
             If (sbSelectColumns.Length > 0) Then
@@ -315,13 +314,11 @@ Public Class DbServices
             Dim strColumn = pi.Attributos.QuotePrefix & pi.Attributos.CampoOrigen & pi.Attributos.QuoteSufix
             sbSelectColumns.Append(strColumn)
         Next
-        retVal = sbSelectColumns.ToString
-        Return retVal
+        Return sbSelectColumns.ToString
     End Function
 
     Private Function GetClientesUpdateColumns() As String
         Dim sbSelectColumns As New StringBuilder
-        Dim retVal As String = String.Empty
 
         ' Same column list as the select version, minus autonumber fields, which the update must
         ' not write.
@@ -332,8 +329,7 @@ Public Class DbServices
             Dim strColumn = pi.Attributos.QuotePrefix & pi.Attributos.CampoOrigen & pi.Attributos.QuoteSufix
             sbSelectColumns.Append(strColumn)
         Next
-        retVal = sbSelectColumns.ToString
-        Return retVal
+        Return sbSelectColumns.ToString
     End Function
 
 
@@ -376,15 +372,15 @@ Public Class DbServices
         Dim lstret As New List(Of Provincia)
         ' In PROVIN the province name is stored in the column called Municipio; the aliases map it
         ' onto Provincia.
-        Dim cmdPaises As New OleDbCommand("Select [Provincia INE] as CodigoProvincia, Municipio as NombreProvincia From PROVIN", _dbNotarioConnection)
-        Dim drPaises As OleDbDataReader = cmdPaises.ExecuteReader()
-        If Not drPaises.HasRows Then
+        Dim cmdProvincias As New OleDbCommand("Select [Provincia INE] as CodigoProvincia, Municipio as NombreProvincia From PROVIN", _dbNotarioConnection)
+        Dim drProvincias As OleDbDataReader = cmdProvincias.ExecuteReader()
+        If Not drProvincias.HasRows Then
             Return lstret
         End If
-        While drPaises.Read()
+        While drProvincias.Read()
             Dim pr As New Provincia With {
-                .CodigoProvincia = drPaises.GetString(drPaises.GetOrdinal("CodigoProvincia")),
-                .NombreProvincia = drPaises.GetString(drPaises.GetOrdinal("NombreProvincia"))
+                .CodigoProvincia = drProvincias.GetString(drProvincias.GetOrdinal("CodigoProvincia")),
+                .NombreProvincia = drProvincias.GetString(drProvincias.GetOrdinal("NombreProvincia"))
             }
             lstret.Add(pr)
         End While

@@ -47,16 +47,14 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
     End Sub
 
     Public Overrides Function GuardarDocumento(ByVal currentDoc As Global.Lorvivex.DigiIdentidad.Core.obmezaDocumentoIdentidad, ByRef strMensajeError As String) As Boolean
-        Dim _rootDoc As Global.Lorvivex.DigiIdentidad.Core.obmezaDocumentoIdentidad = currentDoc
-
         SimpleLog.Log("Iniciando 'GuardarDocumento' ...")
         ' Convertirlo en ficheros
 
         Try
-            MyBase.InicializarArchivos2Borrar(_rootDoc)
+            MyBase.InicializarArchivos2Borrar(currentDoc)
 
             Dim objGuardarParaDebug As New Global.Lorvivex.DigiIdentidad.Integracion.EscanIdentidad.GuardarParaDebug
-            objGuardarParaDebug.GuardarParaDebug(_rootDoc, MyBase.HelperDigiIdentidad)
+            objGuardarParaDebug.GuardarParaDebug(currentDoc, MyBase.HelperDigiIdentidad)
             objGuardarParaDebug = Nothing
 
             ' The database record is written before the images. If image saving or GenerarIni then
@@ -67,9 +65,9 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
 
             Dim objGuardarImagenes As New Global.Lorvivex.DigiIdentidad.Integracion.EscanIdentidad.GuardarImagenesEstandar(_confEN.Carpetas.DocUni.Identidad)
 
-            objGuardarImagenes.GuardarImagenesEstandar(_rootDoc)
+            objGuardarImagenes.GuardarImagenesEstandar(currentDoc)
 
-            objGuardarImagenes.GenerarIni(_rootDoc) 'Este falla con documentos con demasiadas páginas
+            objGuardarImagenes.GenerarIni(currentDoc) 'Este falla con documentos con demasiadas páginas
             objGuardarImagenes = Nothing
 
             ' Reached only when every step succeeded; on an exception the Catch returns first and
