@@ -200,7 +200,7 @@ Public Class GuardarEstandarEnlaceLorvivex
 
 #End Region
 
-#Region "funciones auxliares"
+#Region "funciones auxiliares"
 
     Public Function GetSubpathDocumentoIdentidad(strNumeroDocumento As String) As String
         ' Example: "12345678Z" gives "8Z\1\12345678Z", taking the last two characters, then

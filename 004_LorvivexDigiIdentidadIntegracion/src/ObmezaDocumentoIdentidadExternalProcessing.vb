@@ -22,17 +22,17 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
     Public Sub New()
         ' The log goes to AppData under Lorvivex\DigiIdentidad\Log, in a file named after this
         ' assembly.
-        My.Application.Log.DefaultFileLogWriter.CustomLocation = io.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Lorvivex\DigiIdentidad\Log")
-        My.Application.Log.DefaultFileLogWriter.BaseFileName = io.Path.GetFileNameWithoutExtension(System.Reflection.Assembly.GetExecutingAssembly.Location)
+        My.Application.Log.DefaultFileLogWriter.CustomLocation = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Lorvivex\DigiIdentidad\Log")
+        My.Application.Log.DefaultFileLogWriter.BaseFileName = IO.Path.GetFileNameWithoutExtension(System.Reflection.Assembly.GetExecutingAssembly.Location)
         My.Application.Log.DefaultFileLogWriter.AutoFlush = True
         My.Application.Log.DefaultFileLogWriter.TraceOutputOptions = TraceOptions.DateTime
 
         ' A database name in settings overrides the default name; both resolve inside the exported
         ' CSV folder.
         If Not String.IsNullOrEmpty(My.Settings.NombreMDB) Then
-            fullRutaMdb = io.Path.Combine(ModOpcionesCarpetas.RutaCarpetasExportadosCSV, My.Settings.NombreMDB)
+            fullRutaMdb = IO.Path.Combine(ModOpcionesCarpetas.RutaCarpetasExportadosCSV, My.Settings.NombreMDB)
         Else
-            fullRutaMdb = io.Path.Combine(ModOpcionesCarpetas.RutaCarpetasExportadosCSV, cteNombreBaseDatos)
+            fullRutaMdb = IO.Path.Combine(ModOpcionesCarpetas.RutaCarpetasExportadosCSV, cteNombreBaseDatos)
         End If
 
         ' Throwing here means no instance exists without a database file to write to.
