@@ -16,8 +16,8 @@ Public Class CommandsLineHelper
     ''' stops, so later arguments are not read.
     ''' </summary>
     Public Sub ProcessCommandLine(ByRef vcomandoNavegar As Boolean)
-        Dim listGarbagevb As String()
-        Dim strUniqueRemove As New List(Of String)
+        Dim commandLineArgs As String()
+        Dim uniqueArgs As New List(Of String)
         Dim bAlreadyExist = False
 
         Dim bGrupo = False
@@ -25,39 +25,39 @@ Public Class CommandsLineHelper
             If Environment.GetCommandLineArgs.Length = 0 Then
                 Return
             End If
-                listGarbagevb = Environment.GetCommandLineArgs
+                commandLineArgs = Environment.GetCommandLineArgs
 
                 ' Element 0 is the executable path. It is dropped only because it contains VSHOST
                 ' or DIGIIDENTIDAD.INTEGRACION.SVED.
-                For i As Integer = 0 To listGarbagevb.GetUpperBound(0)
+                For i As Integer = 0 To commandLineArgs.GetUpperBound(0)
                     ' Repeated arguments are skipped. The comparison is case-sensitive, so "ABC"
                     ' and "abc" are both kept.
                     bAlreadyExist = False
-                    For Each vobjstring As String In strUniqueRemove
-                        If vobjstring = listGarbagevb(i) Then
+                    For Each vobjstring As String In uniqueArgs
+                        If vobjstring = commandLineArgs(i) Then
                             bAlreadyExist = True
                             Exit For
                         End If
                     Next
                     If bAlreadyExist Then
                     Else
-                        strUniqueRemove.Add(listGarbagevb(i))
-                    If ValidateLine(listGarbagevb(i)) Then
-                        If Directory.Exists(listGarbagevb(i)) Then
-                            InfoDirectoryCommandLines.Add(New DirectoryInfo(listGarbagevb(i)))
-                            DirectoryCommandLines.Add(listGarbagevb(i))
-                        ElseIf File.Exists(listGarbagevb(i)) Then
+                        uniqueArgs.Add(commandLineArgs(i))
+                    If ValidateLine(commandLineArgs(i)) Then
+                        If Directory.Exists(commandLineArgs(i)) Then
+                            InfoDirectoryCommandLines.Add(New DirectoryInfo(commandLineArgs(i)))
+                            DirectoryCommandLines.Add(commandLineArgs(i))
+                        ElseIf File.Exists(commandLineArgs(i)) Then
                             ' A file maps to a document number by dropping its extension and last
                             ' character, e.g. "12345678C.jpg" gives "12345678".
-                            Dim vObtenerNumDoc = Path.GetFileNameWithoutExtension(listGarbagevb(i))
+                            Dim vObtenerNumDoc = Path.GetFileNameWithoutExtension(commandLineArgs(i))
                             vObtenerNumDoc = vObtenerNumDoc.Substring(0, vObtenerNumDoc.Length - 1) 'Restamos porque se concatena la C cuando Digitalizamos
                             NumerosDICommandLines.Add(vObtenerNumDoc)
                         End If
                     Else
-                        If listGarbagevb(i).ToUpper.Contains("VSHOST") _
-                        OrElse listGarbagevb(i).ToUpper.Contains("DIGIIDENTIDAD.INTEGRACION.SVED") Then
+                        If commandLineArgs(i).ToUpper.Contains("VSHOST") _
+                        OrElse commandLineArgs(i).ToUpper.Contains("DIGIIDENTIDAD.INTEGRACION.SVED") Then
                         Else
-                            Select Case listGarbagevb(i).ToLower
+                            Select Case commandLineArgs(i).ToLower
                                 Case "abrirwebestadistica"
                                     vcomandoNavegar = True
                                     Return
@@ -66,13 +66,13 @@ Public Class CommandsLineHelper
                             ' "grupo" (any case) makes the next argument the protocol number
                             ' instead of a document number. If "grupo" is last, NumProtocolo stays
                             ' Nothing.
-                            If listGarbagevb(i).ToLower = "grupo" Then
+                            If commandLineArgs(i).ToLower = "grupo" Then
                                 bGrupo = True
                             ElseIf bGrupo = True Then
-                                NumProtocolo = listGarbagevb(i).Trim
+                                NumProtocolo = commandLineArgs(i).Trim
                                 bGrupo = False
                             Else
-                                NumerosDICommandLines.Add(listGarbagevb(i))
+                                NumerosDICommandLines.Add(commandLineArgs(i))
                             End If
                         End If
                     End If

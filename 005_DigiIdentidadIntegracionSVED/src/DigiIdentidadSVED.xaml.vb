@@ -6,7 +6,7 @@ Partial Public Class DigiIdentidadSVED
     Private vcomandoNavegar As Boolean = False 'Indica que se trata de una invocacion para navegar la pagina de estadisticas
 
     Public _ListOfDNI As List(Of String)
-    Private _ListOfDNI_Repositroio As List(Of Lorvivex.DigiIdentidad.Repositorio.Repositorio)
+    Private _ListOfDNI_Repositorio As List(Of Lorvivex.DigiIdentidad.Repositorio.Repositorio)
     ''' <summary>
     ''' All command-line work runs here, before the window is shown. With an invalid licence nothing
     ''' is loaded.
@@ -14,24 +14,23 @@ Partial Public Class DigiIdentidadSVED
     Public Sub New()
         InitializeComponent()
         If FoxIDControl.ValidadorLicencia.ValidarLicenicaSVED Then
-            Dim vOetro As New CommandsLineHelper
-            Dim _listInfo As New List(Of Object)(0)
-            vOetro.ProcessCommandLine(vcomandoNavegar)
+            Dim comandos As New CommandsLineHelper
+            comandos.ProcessCommandLine(vcomandoNavegar)
             ' Statistics mode opens the web page and closes the window without loading any
             ' document.
             If vcomandoNavegar Then
-                _ListOfDNI_Repositroio = Nothing
+                _ListOfDNI_Repositorio = Nothing
                 If FoxIDControl.ValidadorLicencia.ValidarLicenicaSVED Then
                     FoxIDControl.NavegarURLUserMain()
                     Me.Close()
                     Me.Finalize()
                 End If
             Else
-                If vOetro.NumerosDICommandLines.Count > 0 Then
-                    _ListOfDNI = vOetro.NumerosDICommandLines
+                If comandos.NumerosDICommandLines.Count > 0 Then
+                    _ListOfDNI = comandos.NumerosDICommandLines
                     If LoadDNI(True) Then
                     Else
-                        If vOetro.InfoFilesCommandLines.Count = 0 AndAlso vOetro.DirectoryCommandLines.Count = 0 Then
+                        If comandos.InfoFilesCommandLines.Count = 0 AndAlso comandos.DirectoryCommandLines.Count = 0 Then
                             Return
                         End If
                     End If
@@ -53,10 +52,10 @@ Partial Public Class DigiIdentidadSVED
         Try
 
 
-            If _ListOfDNI_Repositroio Is Nothing Then
+            If _ListOfDNI_Repositorio Is Nothing Then
             Else
                 Dim vinfoOriginal As Lorvivex.DigiIdentidad.Core.obmezaDocumentoIdentidad
-                For Each repo As Lorvivex.DigiIdentidad.Repositorio.Repositorio In _ListOfDNI_Repositroio
+                For Each repo As Lorvivex.DigiIdentidad.Repositorio.Repositorio In _ListOfDNI_Repositorio
 
                     vinfoOriginal = repo.ObtenerObjetoDocumentoIdentiad(repo.NumeroDocumento)
                     ' If the stored front image no longer exists, the paths found by the
@@ -102,18 +101,18 @@ Partial Public Class DigiIdentidadSVED
         Dim vhelper As New MainViewLoadNumDocFolderHelper
 
         For Each NumDoc As String In _ListOfDNI
-            Dim bDocExite = False
+            Dim bDocExiste = False
             If String.IsNullOrEmpty(NumDoc.Trim) Then
             Else
                 ' The same helper is reused, and each call replaces RepoImagenes, so the object
                 ' added belongs to this number.
-                bDocExite = vhelper.GetFolderNumDoc(NumDoc, bSoloActual)
-                If bDocExite Then
-                    If _ListOfDNI_Repositroio Is Nothing Then
-                        _ListOfDNI_Repositroio = New List(Of Lorvivex.DigiIdentidad.Repositorio.Repositorio)
-                        _ListOfDNI_Repositroio.Add(vhelper.RepoImagenes)
+                bDocExiste = vhelper.GetFolderNumDoc(NumDoc, bSoloActual)
+                If bDocExiste Then
+                    If _ListOfDNI_Repositorio Is Nothing Then
+                        _ListOfDNI_Repositorio = New List(Of Lorvivex.DigiIdentidad.Repositorio.Repositorio)
+                        _ListOfDNI_Repositorio.Add(vhelper.RepoImagenes)
                     Else
-                        _ListOfDNI_Repositroio.Add(vhelper.RepoImagenes)
+                        _ListOfDNI_Repositorio.Add(vhelper.RepoImagenes)
                     End If
                     bExiste = True
                 Else

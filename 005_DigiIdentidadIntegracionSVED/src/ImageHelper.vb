@@ -9,7 +9,7 @@ Public Class ImageHelper
     ''' Lists matching files directly in the folder, without subfolders. An empty folder argument
     ''' means the user's Pictures folder.
     ''' </summary>
-    Public Function GetPicturePaths(Optional sourceDirectory As String = "", Optional spatternfile As String = "*.jpg") As IEnumerable(Of FileInfo)
+    Public Function GetPicturePaths(Optional sourceDirectory As String = "", Optional spatternfile As String = c_defaultImageSearchPattern) As IEnumerable(Of FileInfo)
 
         Try
             If String.IsNullOrEmpty(sourceDirectory) Then
