@@ -249,7 +249,7 @@ Partial Public Class BarcodeReader
     End Function
 #End Region
 
-#Region "Auxliares"
+#Region "Auxiliares"
 
     Private Sub ExtractData(ByVal result As List(Of IBarcodeResponse))
         Dim c As Integer = facade.BarcodeCount

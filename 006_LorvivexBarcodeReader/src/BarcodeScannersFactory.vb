@@ -5,14 +5,14 @@ Imports Lorvivex.BarcodeReader.Interfaces
 ''' </summary>
 Friend Class BarcodeScannersFactory
 
-    Private Property dicContent As New Dictionary(Of EnumBarcodeType, IBarcodeScanner)
-    Private Property dicc As New Dictionary(Of EnumBarcodeType, Type)
+    Private Property scannerCache As New Dictionary(Of EnumBarcodeType, IBarcodeScanner)
+    Private Property scannerTypes As New Dictionary(Of EnumBarcodeType, Type)
 
     Sub New()
-        dicc.Add(EnumBarcodeType.OneD, GetType(OneDScanner))
-        dicc.Add(EnumBarcodeType.DataMatrix, GetType(DataMatrixScanner))
-        dicc.Add(EnumBarcodeType.PDF417, GetType(PDF417Scanner))
-        dicc.Add(EnumBarcodeType.QRCode, GetType(QRScanner))
+        scannerTypes.Add(EnumBarcodeType.OneD, GetType(OneDScanner))
+        scannerTypes.Add(EnumBarcodeType.DataMatrix, GetType(DataMatrixScanner))
+        scannerTypes.Add(EnumBarcodeType.PDF417, GetType(PDF417Scanner))
+        scannerTypes.Add(EnumBarcodeType.QRCode, GetType(QRScanner))
     End Sub
 
     ''' <summary>
@@ -30,20 +30,20 @@ Friend Class BarcodeScannersFactory
         If usecache = False Then
             Return CreateNewIBarcodeScanner(type)
         Else
-            If dicContent.ContainsKey(type) Then
-                Return dicContent(type)
+            If scannerCache.ContainsKey(type) Then
+                Return scannerCache(type)
             Else
                 Dim scanner = CreateNewIBarcodeScanner(type)
-                dicContent.Add(type, scanner)
+                scannerCache.Add(type, scanner)
                 Return scanner
             End If
         End If
     End Function
 
     Private Function CreateNewIBarcodeScanner(ByVal type As EnumBarcodeType) As IBarcodeScanner
-        ' A type with no entry in dicc throws KeyNotFoundException. Each mapped class needs a
+        ' A type with no entry in scannerTypes throws KeyNotFoundException. Each mapped class needs a
         ' public parameterless constructor for Activator.
-        Dim t As Type = dicc(type)
+        Dim t As Type = scannerTypes(type)
         Return CType(Activator.CreateInstance(t), IBarcodeScanner)
     End Function
 
