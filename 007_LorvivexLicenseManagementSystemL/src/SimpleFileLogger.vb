@@ -23,12 +23,10 @@ Public Class SimpleFileLogger
             Return
         Else
             ' True means append, and the file is created if missing.
-            Dim _StreamWriter As New StreamWriter(Path, True)
-            Dim text As String
+            Dim writer As New StreamWriter(Path, True)
             ' The timestamp follows the current culture's date format.
-            text = DateTime.Now.ToString & " - " & logInformation
-            _StreamWriter.WriteLine(text)
-            _StreamWriter.Close()
+            writer.WriteLine(DateTime.Now.ToString & " - " & logInformation)
+            writer.Close()
         End If
     End Sub
 End Class
