@@ -116,8 +116,8 @@ Public Class GuardarImagenesEstandar
         SimpleLog.Log("Guardando imágenes con Core.obmezaDocumentoIdentidad.GuardarImagenesComo")
         ' The moves below read RutaImagenAnverso and RutaImagenReverso, so after this call
         ' they must point at files that exist.
-        Dim currentDirectory As String = Path.Combine(Path.GetTempPath, mydoc.NumeroDocumento)
-        mydoc.GuardarImagenesComo(currentDirectory, Core.EnumFormatosImagen.JPG, Core.EnumCompresion.minima)
+        Dim carpetaTemporal As String = Path.Combine(Path.GetTempPath, mydoc.NumeroDocumento)
+        mydoc.GuardarImagenesComo(carpetaTemporal, Core.EnumFormatosImagen.JPG, Core.EnumCompresion.minima)
         SimpleLog.Log("Imágenes guardadas")
         SimpleLog.Log("Anverso=" & mydoc.RutaImagenAnverso)
         SimpleLog.Log("Reverso=" & mydoc.RutaImagenReverso)
@@ -197,14 +197,14 @@ Public Class GuardarImagenesEstandar
 
         WritePrivateProfileString(strSeccion, "DNI", myDoc.NumeroDocumento, archivoINI)
 
-        Dim tiposocdoc As EscanIdentidadTipoDniEnum = MapearTipoDocIdentidad(myDoc.TipoDeDocumento)
+        Dim tipoDocEscanIdentidad As EscanIdentidadTipoDniEnum = MapearTipoDocIdentidad(myDoc.TipoDeDocumento)
 
         ' The enum reaches the String parameter as its number, so DNI Electrónico is written
         ' as "8".
-        WritePrivateProfileString(strSeccion, "DniTipoCodigo", tiposocdoc, archivoINI)
+        WritePrivateProfileString(strSeccion, "DniTipoCodigo", tipoDocEscanIdentidad, archivoINI)
 
         ' aunque no se configure bien las provincias si que configuramos el tipo doc
-        WritePrivateProfileString(strSeccion, "DniTipo", ObtenerDescripcionTipoDocEscanIdentidad(tiposocdoc), archivoINI)
+        WritePrivateProfileString(strSeccion, "DniTipo", ObtenerDescripcionTipoDocEscanIdentidad(tipoDocEscanIdentidad), archivoINI)
 
         ' A Nothing value reaches the API as NULL, which removes the key instead of writing
         ' it, so absent fields leave no key.

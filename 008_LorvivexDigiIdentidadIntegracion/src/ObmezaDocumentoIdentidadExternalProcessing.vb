@@ -104,10 +104,10 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
             InicializarArchivos2Borrar(cloneDoc)
 
             ' 20121115 Si no existe el directorio de guardado, no se va a intentar siquiera
-            Dim readDocument As New GuardarParaDebug
+            Dim copiaParaDebug As New GuardarParaDebug
             ' GuardarParaDebug handles its own exceptions, so a failure there does not reach
             ' the Catch below.
-            readDocument.GuardarParaDebug(cloneDoc, Me.HelperDigiIdentidad)
+            copiaParaDebug.GuardarParaDebug(cloneDoc, Me.HelperDigiIdentidad)
 
             Dim guardarImagenes As New GuardarImagenesEstandar(Me.HelperDigiIdentidad.GetRaizIdentidad)
 
