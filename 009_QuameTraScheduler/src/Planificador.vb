@@ -82,7 +82,7 @@ Public Class Planificador
             ' Registro del mensaje con Windows, para mantener abierta solo una instancia
             _idQuitMessage = RegisterWindowMessage("QuameTra.Scheduler.Quit")
             ' Registro de HotKey
-            RegisterHotKey(Me.Handle, HotkeysIDsEnum.LaunchTeamViewer, KeyModifier.Control Or KeyModifier.WinKey, Keys.S.GetHashCode)
+            RegisterHotKey(Me.Handle, HotkeysIDsEnum.LaunchTeamViewer, KeyModifier.Control Or KeyModifier.WinKey, Keys.S)
         Catch ex As Exception
             SimpleLog.Log(ex.Message)
             SimpleLog.Log(ex.ToString)
@@ -261,11 +261,11 @@ Public Class Planificador
                     If Not System.IO.File.Exists(TV_path) Then
                         messageHandler(Me, "Cliente TeamViewer no encontrado: " + TV_path)
                     Else
-                        Dim p2 As New System.Diagnostics.ProcessStartInfo() With {.FileName = TV_path,
-                                                                                   .Arguments = String.Empty,
-                                                                                   .WindowStyle = ProcessWindowStyle.Normal
-                                                                                  }
-                        System.Diagnostics.Process.Start(p2)
+                        Dim startInfo As New System.Diagnostics.ProcessStartInfo() With {.FileName = TV_path,
+                                                                                          .Arguments = String.Empty,
+                                                                                          .WindowStyle = ProcessWindowStyle.Normal
+                                                                                         }
+                        System.Diagnostics.Process.Start(startInfo)
                         messageHandler(Me, "Se ha iniciado Teamviewer. Es posible que tarde unos segundos en mostrarse")
                     End If
 
