@@ -34,7 +34,7 @@ Public Class SvedTests
 
     <Fact>
     Public Sub DocumentTypesAndFieldsAreMapped()
-        Dim tipos As New ParseTipoDocumetosIdentidad()
+        Dim tipos As New ParseTipoDocumentosIdentidad()
         Assert.Equal(TipoDocumento.DNI, tipos.MappearTipoDocumento(obmezaTipoDocumento.DNI2015, obmezaTipoDocumento.Desconocido))
         Assert.Equal(TipoDocumento.PASAPORTE, tipos.MappearTipoDocumento(obmezaTipoDocumento.Desconocido, obmezaTipoDocumento.PasaporteBiometrico))
         Assert.Equal(TipoDocumento.OTRO, tipos.MappearTipoDocumento(obmezaTipoDocumento.TarjetaCredito, obmezaTipoDocumento.DNI))

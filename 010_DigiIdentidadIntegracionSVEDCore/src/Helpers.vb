@@ -76,14 +76,14 @@ End Class
 ''' <summary>
 ''' Opens the SVED statistics page (its address is the setting UrlEstadisticas), when licensed.
 ''' </summary>
-Public Class EstadisiticasSVED
+Public Class EstadisticasSVED
     Public Sub NavegarURLUser(validador As ValidarLicenciaSVED)
         If Not validador.ValidarLicenicaSVED() OrElse basConf.UrlEstadisticas = "" Then Return
         Process.Start(basConf.UrlEstadisticas)
     End Sub
 End Class
 
-Public Class DescarCargarFile_Helpervb
+Public Class DescargarFileHelper
     Public Sub DownloadFile(url As String, destino As String)
         Using cliente As New WebClient()
             cliente.DownloadFile(url, destino)
@@ -103,7 +103,7 @@ End Class
 ''' <summary>
 ''' DigiIdentidad's document type as the SVED service names it.
 ''' </summary>
-Public Class ParseTipoDocumetosIdentidad
+Public Class ParseTipoDocumentosIdentidad
     Public Function MappearTipoDocumento(tipo As obmezaTipoDocumento, tipoAnverso As obmezaTipoDocumento) As TipoDocumento
         If tipo = obmezaTipoDocumento.Desconocido OrElse tipo = obmezaTipoDocumento.Error Then tipo = tipoAnverso
         Select Case tipo

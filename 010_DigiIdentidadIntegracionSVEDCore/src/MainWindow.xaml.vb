@@ -325,14 +325,14 @@ Public Class MainWindow
 
 
             End If
-            Dim DescargaFile As New DescarCargarFile_Helpervb()
+            Dim DescargaFile As New DescargarFileHelper()
 
             DescargaFile.DownloadFile(ID.UrlInforme, RutaDestino)
 
             ' Process.Start with a file path opens it with the program Windows associates with PDF
             ' files.
             If basConf.AbrirPDFSVED Then
-                Dim p As Process = Process.Start(RutaDestino)
+                Process.Start(RutaDestino)
             End If
 
 
@@ -411,13 +411,13 @@ Public Class MainWindow
     ''' closes. Any exception not caught inside the loop ends it, and the remaining documents stay
     ''' in ListDNI.
     ''' </summary>
-    Public Sub IniciarValidacionLista(ListaVerficiar As List(Of IntnDocumentoIdentidad))
+    Public Sub IniciarValidacionLista(ListaVerificar As List(Of IntnDocumentoIdentidad))
         Try
-            Dim ParstDoc As New ParseTipoDocumetosIdentidad
+            Dim ParseTipoDoc As New ParseTipoDocumentosIdentidad
             Dim ParseCampos As New ParseCamposSVED
 
 
-            For Each doc As obmezaDocumentoIdentidad In ListaVerficiar
+            For Each doc As obmezaDocumentoIdentidad In ListaVerificar
                 SimpleLog.Log("Iniciando Verificación Documento " & doc.NumeroDocumento)
 
                 If Not IO.File.Exists(doc.RutaImagenAnverso) Then
@@ -446,8 +446,8 @@ Public Class MainWindow
                     SimpleLog.Log("Iniciando copia de imágenes al temporal")
                     Dim rutatemp As String
 
-                    Dim copiaviajeras As New ArchivosTemporalesUtilidades
-                    rutatemp = copiaviajeras.ObtenerRutaArchivoPagina(doc.RutaImagenAnverso)
+                    Dim copiasTemporales As New ArchivosTemporalesUtilidades
+                    rutatemp = copiasTemporales.ObtenerRutaArchivoPagina(doc.RutaImagenAnverso)
 
                     System.IO.File.Copy(doc.RutaImagenAnverso, rutatemp, True)
                     SimpleLog.Log("Copia de imágenes al temporal finalizada")
@@ -457,7 +457,7 @@ Public Class MainWindow
                     mNewOperacion.Imagenes.AnversoVisible = System.IO.File.ReadAllBytes(rutatemp)
                     If Not String.IsNullOrEmpty(doc.RutaImagenReverso) Then
                         If System.IO.File.Exists(doc.RutaImagenReverso) Then
-                            rutatemp = copiaviajeras.ObtenerRutaArchivoPagina(doc.RutaImagenReverso)
+                            rutatemp = copiasTemporales.ObtenerRutaArchivoPagina(doc.RutaImagenReverso)
                             System.IO.File.Copy(doc.RutaImagenReverso, rutatemp, True)
                             mNewOperacion.Imagenes.ReversoVisible = System.IO.File.ReadAllBytes(rutatemp)
 
@@ -490,7 +490,7 @@ Public Class MainWindow
                 mNewOperacion.Otros = doc.RutaImagenAnverso
 
 
-                mNewOperacion.TipoDocumento = ParstDoc.MappearTipoDocumento(doc.TipoDeDocumento, doc.TipoDeDocumentoAnverso)
+                mNewOperacion.TipoDocumento = ParseTipoDoc.MappearTipoDocumento(doc.TipoDeDocumento, doc.TipoDeDocumentoAnverso)
 
 
                 ' _UltimoDoc records the document being checked so the report download can find
@@ -568,7 +568,7 @@ Public Class MainWindow
     End Sub
 
     Public Sub NavegarURLUserMain()
-        Dim NewEstadisticas As New EstadisiticasSVED
+        Dim NewEstadisticas As New EstadisticasSVED
         NewEstadisticas.NavegarURLUser(_ValidadorLicencia)
 
     End Sub
