@@ -6,7 +6,7 @@ Module Module1
 
     Sub Main(args As String())
         If args.Length = 1 Then
-            Dim rutaArchivoIni As String = IO.Path.GetFullPath(IO.Path.Combine({args(0)}))
+            Dim rutaArchivoIni As String = IO.Path.GetFullPath(args(0))
             ' Test for ".ini", in any case, anywhere in the argument, not only at the end.
             If args(0).ToLower().Contains(".ini") Then
                 Dim listaArchivos As List(Of String) = obtenerArchivosIntercalar(rutaArchivoIni)
@@ -22,8 +22,7 @@ Module Module1
 
     Public Sub errorAplicacion(mensaje As String)
         MsgBox(mensaje)
-        ' The string "0" is converted to exit code 0, the same code as a normal end.
-        Environment.Exit("0")
+        Environment.Exit(0)
     End Sub
 
     Public Function obtenerArchivosIntercalar(rutaIni As String) As List(Of String)
@@ -52,25 +51,24 @@ Module Module1
         ' Each path is quoted and gets a trailing space, e.g. {"C:\a.tif","C:\My b.tif"}
         ' becomes ""C:\a.tif" "C:\My b.tif" ". An empty list gives "".
         listaDearchivos.ForEach(Sub(x) concatenador.Append("""" + x + """ "))
-        Dim resultado As String = concatenador.ToString()
-        Return resultado
+        Return concatenador.ToString()
     End Function
 
     Public Sub llamarAlExeDeEvriLio(argumentos As String)
-        Dim pInfo = New Process()
-        pInfo.StartInfo.FileName = IO.Path.Combine(obtenerRutaDigiIdentidad(), "DigiIdentidad_ScanSnapSV600.exe")
-        pInfo.StartInfo.Arguments = argumentos
+        Dim proceso = New Process()
+        proceso.StartInfo.FileName = IO.Path.Combine(obtenerRutaDigiIdentidad(), "DigiIdentidad_ScanSnapSV600.exe")
+        proceso.StartInfo.Arguments = argumentos
         ' Output redirection requires UseShellExecute False. WaitForExit keeps this launcher open
         ' until the application ends.
-        pInfo.StartInfo.UseShellExecute = False
-        pInfo.StartInfo.RedirectStandardError = True
-        pInfo.StartInfo.RedirectStandardOutput = True
-        pInfo.StartInfo.CreateNoWindow = True
-        pInfo.Start()
+        proceso.StartInfo.UseShellExecute = False
+        proceso.StartInfo.RedirectStandardError = True
+        proceso.StartInfo.RedirectStandardOutput = True
+        proceso.StartInfo.CreateNoWindow = True
+        proceso.Start()
         ' Both pipes are drained, so the application never blocks writing to them.
-        pInfo.BeginOutputReadLine()
-        pInfo.BeginErrorReadLine()
-        pInfo.WaitForExit()
+        proceso.BeginOutputReadLine()
+        proceso.BeginErrorReadLine()
+        proceso.WaitForExit()
     End Sub
 
     Public Function obtenerRutaDigiIdentidad() As String
