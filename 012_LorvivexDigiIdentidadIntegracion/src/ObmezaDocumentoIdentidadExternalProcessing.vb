@@ -91,18 +91,18 @@ Public Class ObmezaDocumentoIdentidadExternalProcessing
         Try
             InicializarArchivos2Borrar(myDoc)
 
-            Dim p As New GuardarParaDebug
-            p.Guardar(myDoc, _conf)
+            Dim debug As New GuardarParaDebug
+            debug.Guardar(myDoc, _conf)
 
             Dim IdDocumento As Integer = 0
 
-            Dim p2 As New Add2DB
+            Dim baseDatos As New Add2DB
             ' The id returned here is what the image step below stores the images under, so
             ' this order is required.
-            IdDocumento = p2.Agregar(myDoc, _conf)
+            IdDocumento = baseDatos.Agregar(myDoc, _conf)
 
-            Dim p3 As New GuardarImagenes
-            p3.Guardar(IdDocumento, myDoc, _conf)
+            Dim imagenes As New GuardarImagenes
+            imagenes.Guardar(IdDocumento, myDoc, _conf)
 
             ' Temporary files are deleted only after all steps succeed; on any exception they
             ' stay on disk and the method returns False.
