@@ -2,8 +2,6 @@ Imports System.IO
 Imports System.Runtime.Remoting
 Imports System.Web
 
-#Disable Warning BC42105 ' La funció no torna cap valor en totes les rutes del codi
-#Disable Warning BC42105 ' La funció no torna cap valor en totes les rutes del codi
 Public Class BarcodeReaderFactory
     Private Property cache As IBarCodeReader = Nothing
     Public Function CreateBarcodeReader() As IBarCodeReader
@@ -35,5 +33,3 @@ Public Class BarcodeReaderFactory
         Return Nothing
     End Function
 End Class
-#Enable Warning BC42105 ' La funció no torna cap valor en totes les rutes del codi
-#Enable Warning BC42105 ' La funció no torna cap valor en totes les rutes del codi
