@@ -10,8 +10,8 @@ Friend Class EstablecerValoresNoObtenidos
     Private Property perfilARellenar As New NuevoPerfil
     Friend exitProgram As Boolean
 
-    Public Sub New(ByVal pRelleanar As NuevoPerfil)
-        perfilARellenar = pRelleanar
+    Public Sub New(ByVal pRellenar As NuevoPerfil)
+        perfilARellenar = pRellenar
         check()
     End Sub
 
@@ -73,15 +73,15 @@ Friend Class EstablecerValoresNoObtenidos
                 ' Single quotes are escaped so the ID stays inside the WQL string literal.
                 Dim deviceSearch As New ManagementObjectSearcher("root\CIMV2", "Select * From Win32_PnPEntity Where DeviceID = '" & hardwareId.Replace("'", "\'") & "'")
                 Dim nombreDispositivo As String
-                Dim fupEnum As EnumeradoDeEscaneres
+                Dim modelo As EnumeradoDeEscaneres
                 For Each device As ManagementObject In deviceSearch.Get
                     ' Removes the "ScanSnap " prefix and uppercases the name so it can match an
                     ' enum member. Non-matching devices are skipped.
                     nombreDispositivo = CStr(device("Name")).Replace("ScanSnap ", String.Empty).ToUpper
-                    If ([Enum].TryParse(nombreDispositivo, fupEnum)) Then
+                    If ([Enum].TryParse(nombreDispositivo, modelo)) Then
                         ' The same model seen more than once is added each time, so AsignarEscaner
                         ' counts entries rather than distinct models.
-                        escanerEncontrado.Add(fupEnum.ToString)
+                        escanerEncontrado.Add(modelo.ToString)
                     End If
                 Next
             Next

@@ -17,8 +17,8 @@ Class InstaladorDePerfil
         If Not IO.Directory.Exists(directorioCompleto) Then
             IO.Directory.CreateDirectory(directorioCompleto)
         Else
-            For Each foo As String In IO.Directory.GetFiles(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "LorvivexPerfilesScanSnap"))
-                IO.File.Delete(foo)
+            For Each archivo As String In IO.Directory.GetFiles(directorioCompleto)
+                IO.File.Delete(archivo)
             Next
         End If
 

@@ -34,7 +34,7 @@ Class ManejadorEstadoDigiIdentidad
             iDigiIdentidadFactoria = CreateObject("Lorvivex.DigiIdentidad.Core.obmezaFactoria")
             iDigiIdentidadConfiguracion = CreateObject("Lorvivex.DigiIdentidad.Core.Configuracion.ConfiguracionCOM")
 
-            ObtenerDigiIdentidad = True
+            Return True
 
         Catch
             Return False

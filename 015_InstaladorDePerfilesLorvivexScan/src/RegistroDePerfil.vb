@@ -52,13 +52,13 @@ Class RegistroDePerfil
 
     Private Sub Register(ByVal appname As String, ByVal iniPath As String, ByVal pathappname As String)
 
-        Dim _regeditRes = _regeditRootRes & _nombreClave
+        Dim claveRes = _regeditRootRes & _nombreClave
 
         ' The default value holds the full path built from pathappname and appname, for example
         ' folder "C:\P" and name "a.exe" give "C:\P\a.exe".
-        Registry.SetValue(_regeditRes, String.Empty, IO.Path.Combine(pathappname, appname))
-        Registry.SetValue(_regeditRes, "Config", iniPath)
-        Registry.SetValue(_regeditRes, "Path", pathappname)
+        Registry.SetValue(claveRes, String.Empty, IO.Path.Combine(pathappname, appname))
+        Registry.SetValue(claveRes, "Config", iniPath)
+        Registry.SetValue(claveRes, "Path", pathappname)
 
     End Sub
 

@@ -12,8 +12,8 @@ Class VentanaSeleccionEscaner
 
     Private Sub RellenarCombo(ByVal listaDeEscaneres As String())
 
-        For Each foo In listaDeEscaneres
-            ComboBox1.Items.Add(foo)
+        For Each escaner In listaDeEscaneres
+            ComboBox1.Items.Add(escaner)
         Next
 
     End Sub

@@ -147,13 +147,13 @@ Friend Class fMain
             ' The resource name is the namespace, then the profile name, then ".ini". For example,
             ' "SV600" gives "InstaladorDePerfilesLorvivexScanSnap.SV600.ini". Each selectable
             ' scanner name needs a matching embedded file.
-            Using imageStream As Stream = assembly.GetManifestResourceStream("InstaladorDePerfilesLorvivexScanSnap" & "." & nameProfile & ".ini") 'Nombre del archivo incrustado
+            Using recurso As Stream = assembly.GetManifestResourceStream("InstaladorDePerfilesLorvivexScanSnap" & "." & nameProfile & ".ini") 'Nombre del archivo incrustado
 
                 ' Create replaces an existing file's content.
                 Using file As New FileStream(Path.Combine(Destination, nameProfile & ".ini"), FileMode.Create)
                     file.Flush()
 
-                    imageStream.CopyTo(file)
+                    recurso.CopyTo(file)
                 End Using
             End Using
 
