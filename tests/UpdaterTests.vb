@@ -96,11 +96,11 @@ Public Class UpdaterTests
         Assert.Equal("ok", holder.StandardOutput.ReadLine())
         Using ours As New FileLock(path)
             ours.TryGetLock()
-            Assert.False(ours.LockAdquired)
+            Assert.False(ours.LockAcquired)
             holder.Kill()
             holder.WaitForExit()
             ours.TryGetLock()
-            Assert.True(ours.LockAdquired)
+            Assert.True(ours.LockAcquired)
         End Using
         Assert.False(File.Exists(path))
     End Sub

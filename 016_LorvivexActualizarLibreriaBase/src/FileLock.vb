@@ -1,23 +1,23 @@
 ''' <summary>
 ''' Inter-process lock on a file. It is held while the stream is open and bytes 0 to 99 are locked.
-''' LockAdquired reports whether this instance holds it.
+''' LockAcquired reports whether this instance holds it.
 ''' </summary>
 Public Class FileLock
     Implements IDisposable
 
     Private _filePath As String = String.Empty
     Private _fileStream As System.IO.FileStream = Nothing
-    Private _lockAdquired As Boolean = False
+    Private _lockAcquired As Boolean = False
 
     Public Sub New(filePath As String)
         _filePath = filePath
     End Sub
 
     Public Sub TryGetLock()
-        _lockAdquired = False
+        _lockAcquired = False
         Try
             ' Create makes the file or truncates it. Any failure to open or lock leaves
-            ' LockAdquired False.
+            ' LockAcquired False.
             _fileStream = New System.IO.FileStream(_filePath, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.Write)
         Catch ex As Exception
             Return
@@ -27,7 +27,7 @@ Public Class FileLock
             'limitamos la zona bloqueada a los primeros 100 bytes
             'El resto del archivo permite otras inspecciones de lectura, etc.
             _fileStream.Lock(0, 100)
-            _lockAdquired = True
+            _lockAcquired = True
         Catch ex As Exception
             ' Another holder has the lock: the stream opened for it is closed.
             _fileStream.Close()
@@ -35,10 +35,10 @@ Public Class FileLock
         End Try
     End Sub
 
-    Public Sub RealeaseLock()
+    Public Sub ReleaseLock()
         ' Without the lock held, this does nothing, so the file of another holder is never
         ' unlocked or deleted.
-        If Not _lockAdquired Then
+        If Not _lockAcquired Then
             Return
         End If
 
@@ -59,12 +59,12 @@ Public Class FileLock
         Catch ex As Exception
 
         End Try
-        _lockAdquired = False
+        _lockAcquired = False
     End Sub
 
-    Public ReadOnly Property LockAdquired As Boolean
+    Public ReadOnly Property LockAcquired As Boolean
         Get
-            Return _lockAdquired
+            Return _lockAcquired
         End Get
     End Property
 
@@ -74,7 +74,7 @@ Public Class FileLock
         If Not Me.disposedValue Then
             If disposing Then
                 ' The lock is released only through Dispose(True), at most once.
-                Me.RealeaseLock()
+                Me.ReleaseLock()
             End If
         End If
         Me.disposedValue = True

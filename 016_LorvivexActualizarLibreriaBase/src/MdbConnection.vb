@@ -167,8 +167,8 @@ Public Class MdbConnection
                         Using reader As OleDbDataReader = cmd.ExecuteReader
                             If reader.HasRows Then
                                 reader.Read()
-                                Dim nTest As Integer = CInt(reader.GetValue(reader.GetOrdinal("NumDoc")))
-                                If nTest > 0 Then
+                                Dim numDoc As Integer = CInt(reader.GetValue(reader.GetOrdinal("NumDoc")))
+                                If numDoc > 0 Then
                                     resultados.Add(nt.Value)
                                     ' This leaves only the table loop. A notary's DNI is added at
                                     ' most once, as soon as any table shows activity.
